@@ -1,0 +1,94 @@
+Imports SoltaRex
+
+''' <summary>SoltaRex as it runs: Sub Main with Options.txt beside the exe and the registers in TextFileFolder.</summary>
+Public Class SoltaRexTests
+    Private ReadOnly myDir As String = Path.GetDirectoryName(GetType(frmSoltaRex).Assembly.Location) & "/"
+    Private ReadOnly myFolder As String = Path.Combine(Path.GetTempPath(), "soltarex-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(myFolder)
+        File.WriteAllText(myDir & "Options.txt", "TextFileFolder," & myFolder & vbCrLf)
+        File.WriteAllText(myFolder & "/Prefixes.txt", "AB" & vbCrLf & "CD" & vbCrLf)
+        File.WriteAllText(myFolder & "/AB Numbers.txt", "0040" & vbCrLf & "00041" & vbCrLf)
+        File.WriteAllText(myFolder & "/CD Numbers.txt", "0001" & vbCrLf)
+        File.Delete(myDir & "Input.txt")
+    End Sub
+
+    Private Function Register(prefix As String) As String()
+        Return File.ReadAllLines(myFolder & "/" & prefix & " Numbers.txt")
+    End Function
+
+    Private Shared Sub Pick(f As Form, index As Integer)
+        CType(f, frmSoltaRex).cPrefix.SelectedIndex = index
+    End Sub
+
+    Private Sub RunMain(ParamArray steps() As Action(Of Form))
+        Dim ui As New UiSteps(steps)
+        mdlGlobals.Main()
+        ui.Check()
+    End Sub
+
+    <Fact>
+    Public Sub PickingPrefixReservesNextNumberAndOkWritesOutput()
+        RunMain(Sub(f) Pick(f, 0),
+                Sub(f)
+                    Assert.Equal("AB00042", CType(f, frmSoltaRex).tNumber.Text)
+                    Assert.Equal("00042", Register("AB").Last())
+                    Pick(f, 1)
+                End Sub,
+                Sub(f)
+                    Assert.DoesNotContain("00042", Register("AB"))
+                    Assert.Equal("CD0002", CType(f, frmSoltaRex).tNumber.Text)
+                    CType(f, frmSoltaRex).Button1.PerformClick()
+                End Sub)
+        Assert.Equal({"Number,CD0002", "Prefix,CD"}, File.ReadAllLines(myDir & "Output.txt"))
+        Assert.Equal({"0001", "0002"}, Register("CD"))
+    End Sub
+
+    <Fact>
+    Public Sub ClosingWithoutOkHandsNumberBack()
+        RunMain(Sub(f) Pick(f, 0),
+                Sub(f) Assert.Equal("00042", Register("AB").Last()),
+                Sub(f) f.Close())
+        Assert.Equal({"0040", "00041"}, Register("AB"))
+        Assert.False(File.Exists(myDir & "Output.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub InputPreselectsPrefixWithoutReserving()
+        File.WriteAllText(myDir & "Input.txt", "Number,AB0042" & vbCrLf)
+        RunMain(Sub(f)
+                    Assert.Equal("AB", CType(f, frmSoltaRex).cPrefix.Text)
+                    Assert.Equal("AB0042", CType(f, frmSoltaRex).tNumber.Text)
+                    CType(f, frmSoltaRex).Button1.PerformClick()
+                End Sub)
+        Assert.Equal({"0040", "00041"}, Register("AB"))
+        Assert.Equal("Number,AB0042", File.ReadAllLines(myDir & "Output.txt")(0))
+    End Sub
+
+    <Fact>
+    Public Sub ErrorPaths()
+        ' OK with no number: the message is shown and the dialog stays open.
+        Dim sawMessage As Boolean
+        RunMain(Sub(f) CType(f, frmSoltaRex).Button1.PerformClick(),
+                Sub(f)
+                    sawMessage = TypeOf f IsNot frmSoltaRex
+                    f.Close()
+                End Sub,
+                Sub(f)
+                    Assert.IsType(Of frmSoltaRex)(f)
+                    f.Close()
+                End Sub)
+        Assert.True(sawMessage)
+        Assert.False(File.Exists(myDir & "Output.txt"))
+
+        ' Options.txt without TextFileFolder, then no Options.txt: the program cannot start.
+        For Each options In {"Other,value", Nothing}
+            If options Is Nothing Then File.Delete(myDir & "Options.txt") Else File.WriteAllText(myDir & "Options.txt", options)
+            mdlGlobals.myTextFileFolder = ""
+            Dim ui As New UiSteps(Sub(f) f.Close())
+            Assert.False(mdlGlobals.ReadOptions())
+            ui.Check()
+        Next
+    End Sub
+End Class
