@@ -172,11 +172,11 @@ Imports DraleFen.mdlSolidWorks
     DetachEventHandlers()
 
     If Not (menuDoc Is Nothing) Then
-      Marshal.ReleaseComObject(menuDoc)
+      If Marshal.IsComObject(menuDoc) Then Marshal.ReleaseComObject(menuDoc)
       menuDoc = Nothing
     End If
 
-    Marshal.ReleaseComObject(iSwApp)
+    If Marshal.IsComObject(iSwApp) Then Marshal.ReleaseComObject(iSwApp)
     iSwApp = Nothing
     ' Two collect and finalise passes let released COM wrappers be finalised before SolidWorks
     ' unloads the add-in.
@@ -466,6 +466,9 @@ Imports DraleFen.mdlSolidWorks
 
   Private Sub ResizeImage(ByVal SourceImageFilename As String, ByVal TargetImageFilename As String, ByVal ScaleFactor As Double)
 
+    ' GDI+ takes the name as it is, so the "\" that myAppPath ends with must suit this system.
+    SourceImageFilename = SourceImageFilename.Replace("\"c, IO.Path.DirectorySeparatorChar)
+    TargetImageFilename = TargetImageFilename.Replace("\"c, IO.Path.DirectorySeparatorChar)
     Dim myBitMap As New System.Drawing.Bitmap(SourceImageFilename)
 
     ' Double to Integer conversion rounds half to even. A width of 15 * 1.5 = 22.5 becomes 22.
@@ -494,7 +497,7 @@ Imports DraleFen.mdlSolidWorks
     Catch
     End Try
 
-    Marshal.ReleaseComObject(iCmdMgr)
+    If Marshal.IsComObject(iCmdMgr) Then Marshal.ReleaseComObject(iCmdMgr)
 
     iCmdMgr = Nothing
 
@@ -565,6 +568,26 @@ Imports DraleFen.mdlSolidWorks
 
     openDocs.Clear()
 
+  End Sub
+
+  Sub AttachSWEvents()
+    AddHandler iSwApp.ActiveDocChangeNotify, AddressOf SldWorks_ActiveDocChangeNotify
+    AddHandler iSwApp.DocumentLoadNotify2, AddressOf SldWorks_DocumentLoadNotify2
+    AddHandler iSwApp.FileNewNotify2, AddressOf SldWorks_FileNewNotify2
+    AddHandler iSwApp.ActiveModelDocChangeNotify, AddressOf SldWorks_ActiveModelDocChangeNotify
+    AddHandler iSwApp.FileOpenPostNotify, AddressOf SldWorks_FileOpenPostNotify
+    AddHandler iSwApp.PromptForFilenameNotify, AddressOf SldWorks_PromptForFileNameNotify
+    AddHandler iSwApp.PromptForMultipleFileNamesNotify, AddressOf SldWorks_PromptForMultipleFileNamesNotify
+  End Sub
+
+  Sub DetachSWEvents()
+    RemoveHandler iSwApp.ActiveDocChangeNotify, AddressOf SldWorks_ActiveDocChangeNotify
+    RemoveHandler iSwApp.DocumentLoadNotify2, AddressOf SldWorks_DocumentLoadNotify2
+    RemoveHandler iSwApp.FileNewNotify2, AddressOf SldWorks_FileNewNotify2
+    RemoveHandler iSwApp.ActiveModelDocChangeNotify, AddressOf SldWorks_ActiveModelDocChangeNotify
+    RemoveHandler iSwApp.FileOpenPostNotify, AddressOf SldWorks_FileOpenPostNotify
+    RemoveHandler iSwApp.PromptForFilenameNotify, AddressOf SldWorks_PromptForFileNameNotify
+    RemoveHandler iSwApp.PromptForMultipleFileNamesNotify, AddressOf SldWorks_PromptForMultipleFileNamesNotify
   End Sub
 
   ''' <summary>
