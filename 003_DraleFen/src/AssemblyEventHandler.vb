@@ -91,7 +91,7 @@ Partial Public Class AssemblyEventHandler
             Dim itemTemp As String = itemName
             If Not myPropertyOptions.HideForm Then
                 objForm = New frmProperties
-                objForm.Populate(True, False, False, False)
+                objForm.Populate(itemName, True, False, False)
                 dr = objForm.ShowDialog()
             Else
                 If myPropertyOptions.UseNumbering Then

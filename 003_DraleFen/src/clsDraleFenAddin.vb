@@ -799,7 +799,7 @@ Imports DraleFen.mdlSolidWorks
         If Not Part Is Nothing Then
 
           Dim myForm As New frmProperties
-          myForm.Populate("", False, False, False)
+          myForm.Populate("", False, False, True)
           Dim myResult = myForm.ShowDialog()
 
           If myResult = DialogResult.OK Then

@@ -69,8 +69,6 @@ Public Class frmProperties
         isVirtual = inIsVirtual
         isVirtualSave = inIsVirtualSave
 
-        InitSldWorks()
-
 
         docType = Part.GetType
 
@@ -558,7 +556,7 @@ Public Class frmProperties
                 ElseIf myProperties(i).PropertyType = 4 Then
                     ' Number Padded
                     iNum = Val(Me.myText(i).Text)
-                    myCustPropVal = Format(CStr(iNum), New String("0"c, myProperties(i).NumberFormat))
+                    myCustPropVal = Format(iNum, New String("0"c, myProperties(i).NumberFormat))
                 ElseIf myProperties(i).PropertyType = 6 Then
                     myCustPropVal = Me.myText(i).Text
                 ElseIf myProperties(i).PropertyType = 5 Then

@@ -109,7 +109,7 @@ Public Class frmPropertyDefinitions
 
     ''' <summary>
     ''' Must run before any AddRow, because AddRow copies position, size and items from the row
-    ''' above. With Nothing, only row 0 is registered and left empty.
+    ''' above. Row 0 gets AddRow's defaults; with Nothing, only row 0 is registered and left empty.
     ''' </summary>
     Public Sub Populate(ByVal myProp As clsPropertyDefinitions)
         myProps.Add(tProperty0)
@@ -121,6 +121,12 @@ Public Class frmPropertyDefinitions
         myFormats.Add(btnFormat0)
         myArrows.Add(btnUp0)
         myRemoves.Add(btnRemove0)
+
+        myFormatStrings.Add(CStr(0))
+        myFormatNumbers.Add(CStr(5))
+        myFormatDates.Add("dd/MM/yyyy")
+        myDBConnections.Add("")
+        myDBQueries.Add("")
 
         If myProp Is Nothing Then Exit Sub
 
@@ -139,13 +145,13 @@ Public Class frmPropertyDefinitions
             For Each s As String In myProp.Properties(i).List
                 myListStrings(i).Add(s)
             Next s
-            myFormatStrings.Add(CStr(myProp.Properties(i).StringFormat))
-            myFormatNumbers.Add(CStr(myProp.Properties(i).NumberFormat))
-            myFormatDates.Add(myProp.Properties(i).DateFormat)
+            myFormatStrings(i) = CStr(myProp.Properties(i).StringFormat)
+            myFormatNumbers(i) = CStr(myProp.Properties(i).NumberFormat)
+            myFormatDates(i) = myProp.Properties(i).DateFormat
             ' A Date/Time property (type 5) saved without a format gets this default.
             If myTypes(i).SelectedIndex = 5 And myFormatDates(i) = "" Then myFormatDates(i) = "dd/MM/yyyy hh:mm:ss"
-            myDBConnections.Add(myProp.Properties(i).DBConnectionString)
-            myDBQueries.Add(myProp.Properties(i).DBQuery)
+            myDBConnections(i) = myProp.Properties(i).DBConnectionString
+            myDBQueries(i) = myProp.Properties(i).DBQuery
         Next i
     End Sub
 

@@ -135,11 +135,11 @@ Public Class frmPropertyList
             If chkPreviousDropList.Checked = True Then
                 For i = 0 To Me.cValue.Items.Count - 1
                     j = Me.myProperties.IndexOf(Me.mySelectedList)
-                    While j > -1 AndAlso Me.myValues(j) <> Me.cValue.Text
+                    While j > -1 AndAlso Me.myValues(j) <> Me.cValue.Items(i)
                         j = Me.myProperties.IndexOf(Me.mySelectedList, j + 1)
                     End While
                     If j = -1 Then
-                        MsgBox("One of the lists for the drop down values is empty: " + myValues(i))
+                        MsgBox("One of the lists for the drop down values is empty: " + Me.cValue.Items(i))
                         e.Cancel = True
                         Exit Sub
                     End If

@@ -458,7 +458,7 @@ Public Class frmPropertyOptions
             props.ManageDrawingConfigs = False
             props.DropDownLength = 0
 
-            myAppPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
+            myAppPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\"
             sr = New StreamReader(myFile, True)
             Do Until sr.EndOfStream
                 ' Trim runs before the comment is stripped, so "WRAPSTRING,$$ 'note" stores "$$ "
@@ -520,7 +520,7 @@ nxtmember:
 
             ' Expands every ".\" to the add-in's own folder, e.g. ".\num.exe" becomes "<add-in
             ' folder>\num.exe". myAppPath is assigned above for this.
-            props.NumberExe = Replace(props.NumberExe, ".\", myAppPath & "\", 1, -1, CompareMethod.Text)
+            props.NumberExe = Replace(props.NumberExe, ".\", myAppPath, 1, -1, CompareMethod.Text)
 
             ' Legacy files have no numbers-text setting, so numbering is switched on only when a
             ' number program was given.

@@ -175,6 +175,7 @@ Module mdlSolidWorks
     Public Sub SetVariable(ByVal myMgr As CustomPropertyManager, ByVal myVar As String, ByVal myVal As String)
         Dim i As Integer
         Dim myNames As Object
+        myVal = Replace(myVal, myPropertyOptions.WrapString, vbNewLine)
         myNames = myMgr.GetNames
         If myNames Is Nothing Then  'there is no custom property yet
             Call myMgr.Add2(myVar, swCustomInfoType_e.swCustomInfoText, myVal)

@@ -35,7 +35,7 @@ public class SldWorks
         public DFileNotify FileOpenPost;
         public DPromptForFilenameNotify Prompt;
         public DPromptForMultipleFileNamesNotify PromptMulti;
-        public string PromptFile, Cwd = Directory.GetCurrentDirectory();
+        public string PromptFile, Cwd = Directory.GetCurrentDirectory() + "\\";
         public object PromptFiles;
         public Dictionary<int, string> Prefs = new Dictionary<int, string> { { 28, "" }, { 8, "Part.prtdot" } };
         public HashSet<int> Hidden = new HashSet<int>();
@@ -102,7 +102,7 @@ public class SldWorks
     }
 
     /// <summary>Host's file-name prompt; returns the name the add-in set when it handled it (non-zero), else null.</summary>
-    internal string PromptForFilename(string suggested, int docType, int cause)
+    public string PromptForFilename(string suggested, int docType, int cause)
     {
         s.PromptFile = null;
         int r = Fire(s.Prompt, 0, suggested, docType, cause);
@@ -172,7 +172,7 @@ public class SldWorks
 
     // ---- settings and services ----
     public string RevisionNumber() => "30.1.0";
-    public string GetCurrentWorkingDirectory() => s.Cwd;
+    public string GetCurrentWorkingDirectory() => s.Cwd; // ends with "\": the add-ins append file names to it
     public bool SetCurrentWorkingDirectory(string CurrentWorkingDirectory) { s.Cwd = CurrentWorkingDirectory; return true; }
     public string GetUserPreferenceStringValue(int UserPreferenceValue) => s.Prefs.TryGetValue(UserPreferenceValue, out var v) ? v : "";
     public bool SetAddinCallbackInfo(int ModuleHandle, object AddinCallbacks, int Cookie) { s.Callback = AddinCallbacks; return true; }
