@@ -34,7 +34,7 @@ Public Class frmProperties
     Private myTables As New List(Of String)
     Private myFieldsToShow As New List(Of String)
     Private myFieldsToPick As New List(Of String)
-    Private myDecimalPlaces As New List(Of Integer)
+    Private myDecimalPlaces As New List(Of String)
     Private myCombines As New List(Of String)
     Private myDateFormats As New List(Of String)
     Dim isInit As Boolean
@@ -281,10 +281,9 @@ skipLine:
                         myText(nControls).MaxLength = myLimit
                         myControlType(nControls) = "TEXT"
                     ElseIf myType = "REAL" Then
-                        ' REAL takes one more line, kept in myDefaultValues; myDecimalPlaces stays
-                        ' 0.
+                        ' REAL takes one more line, its number format.
                         myType = myInputFile.ReadLine
-                        myDefaultValues(nControls) = myType
+                        myDecimalPlaces(nControls) = myType
                     ElseIf myType = "INTEGER" Then
                         myControlType(nControls) = "INTEGER"
                     ElseIf myType = "COMBINE" Then
@@ -412,7 +411,7 @@ skipLine:
                                 myCombo.Item(nControls + i).Tag = nControls + i
                                 AddHandler myCombo(nControls + i).TextChanged, AddressOf Combo1_SelectedIndexChanged
                                 AddHandler myCombo(nControls + i).SelectedIndexChanged, AddressOf Combo1_SelectedIndexChanged
-                                AddHandler myCombo(nControls).DropDown, AddressOf Combo1_DropDown
+                                AddHandler myCombo(nControls + i).DropDown, AddressOf Combo1_DropDown
                                 ' Date Pickers
                                 myDate.Add(New DateTimePicker)
                                 Panel1.Controls.Add(myDate(nControls + i))

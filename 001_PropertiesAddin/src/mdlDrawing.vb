@@ -104,9 +104,6 @@ Module mdlDrawing
         Dim myDrawn As String
         myDrawn = GetVariable("Drawn_Date")
 
-        Call SetNote("Mod_By", myDeveloper, myTempName)
-        Call SetNote("Mod_Date", myDrawn, myTempName)
-
         myProject = GetProjectName(GetVariable("Project"))
         myStatus = GetRevisionProperty(myName, myProject, myRevision, "Status")
 
@@ -115,6 +112,8 @@ Module mdlDrawing
 
         Part = myDoc
 
+        Call SetNote("Mod_By", myDeveloper, myTempName)
+        Call SetNote("Mod_Date", myDrawn, myTempName)
         Call SetNote("Prefix", myPrefix, myTempName)
 
         GetRevisions(myName, myProject)

@@ -77,6 +77,8 @@ Module mdlGlobals
         Dim myLine As String
 
         Try
+            ' A missing file in the redirected folder ends the read without a message, before the reset.
+            If fromRedirect AndAlso Not File.Exists(myTextPath & "\Options.txt") Then Exit Sub
             ' Reset global variables
             myMaterialLib = ""
             wrapString = ""
@@ -108,8 +110,6 @@ Module mdlGlobals
             If Not fromRedirect Then
                 myS = New StreamReader(myAppPath & "\Options.txt", True)
             Else
-                ' A missing file in the redirected folder ends the read without a message.
-                If Not File.Exists(myTextPath & "\Options.txt") Then Exit Sub
                 myS = New StreamReader(myTextPath & "\Options.txt", True)
             End If
 
@@ -725,7 +725,7 @@ OpenErr:
             ' the remaining lines.
             Try
                 With Part.Extension.CustomPropertyManager("")
-                    numNames = .GetAll(IDsOut, namesOut, valuesOut)
+                    numNames = .GetAll(namesOut, IDsOut, valuesOut)
                     If numNames > 0 Then
                         ' GetAll returns zero-based arrays, so iCnt runs from 1 to numNames and
                         ' indexes iCnt - 1.

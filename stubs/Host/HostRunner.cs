@@ -12,7 +12,7 @@ namespace Host
 {
     public class HostRunner
     {
-        public const string Usage = "actions: open PATH | new part|assembly|drawing | saveas PATH | save | addconfig NAME | addcomponent PATH | addvirtual\n"
+        public const string Usage = "actions: open PATH | new part|assembly|drawing | saveas PATH | save | addconfig NAME | addcomponent PATH | addvirtual | savevirtual [PATH]\n"
             + "         | select NAME | select face|edge|segment N | select clear | commands | command NAME | page ok|cancel";
         static readonly string[] OneArg = { "open", "new", "saveas", "addconfig", "addcomponent", "command", "page", "select" };
 
@@ -102,6 +102,11 @@ namespace Host
                     break;
                 case "addvirtual":
                     if (Need(2)) Out.WriteLine("component " + Active.InsertVirtualComponent().Name);
+                    break;
+                case "savevirtual":
+                    var vc = Need(2) ? Active.Root.Children.FirstOrDefault(c => c.Virtual) : null;
+                    if (vc != null) Out.WriteLine("saved " + Active.SaveVirtualComponent(vc, arg == "" ? App.GetCurrentWorkingDirectory() + vc.Name + ".SLDPRT" : Path.GetFullPath(arg)));
+                    else if (Need(2)) Out.WriteLine("no virtual component");
                     break;
                 case "select":
                     if (Need()) Select(arg);

@@ -235,6 +235,17 @@ public class ModelDoc2 : PartDoc, AssemblyDoc, DrawingDoc
         return AddComponent(d, "", true);
     }
 
+    /// <summary>Host side: saves a virtual component to a file of its own. The host prompts for the name
+    /// (PromptForFilenameNotify with the model's path); unhandled, the name is FileName.</summary>
+    public string SaveVirtualComponent(Component2 c, string FileName)
+    {
+        var m = c.GetModelDoc();
+        var name = App?.PromptForFilename(m.GetPathName(), 1, 1) ?? FileName;
+        m.SetPath(name); m.Virtual = c.Virtual = false; c.FilePath = name;
+        m.Write(name);
+        return name;
+    }
+
     internal Component2 AddComponent(ModelDoc2 d, string file, bool isVirtual, string name = null, bool notify = true)
     {
         string stem = d != null ? Path.GetFileNameWithoutExtension(d.GetTitle()) : Path.GetFileNameWithoutExtension(file.Replace('\\', '/'));
