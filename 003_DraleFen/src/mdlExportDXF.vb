@@ -739,7 +739,7 @@ Public Module mdlExportDXF
 
         myAVBodies = swPart.GetBodies2(swBodyType_e.swSolidBody, True)
 
-        ' When the part has no solid bodies, only the header has been written to the file.
+        ' When the part has no solid bodies, the file gets only the header and tail.
         If myAVBodies Is Nothing Then
             MsgBox("No Bodies Found.")
         Else
@@ -755,6 +755,7 @@ Public Module mdlExportDXF
                     myFace = myFaces(j)
 
                     myArray = myFace.GetTessTriangles(False)
+                    If myArray IsNot Nothing Then myArray = CType(myArray, Double()).Select(Function(v) v * 1000).ToArray()
 
                     'This returns X,Y,Z - X,Y,Z - X,Y,Z continuing until whole face is done. (N of coords = N of Triangles * 9
                     If myArray Is Nothing = False Then
@@ -771,8 +772,7 @@ Public Module mdlExportDXF
                                 myPoints.Clear()
 
                                 ' Axes are remapped as DXF X = model X, DXF Y = -model Z, DXF Z =
-                                ' model Y. These coordinates are written without the 1000 scale
-                                ' used by the sketch and edge exports.
+                                ' model Y, in millimetres.
                                 myPoint = New clsPoint3d
                                 myPoint.x = myArray(i)
                                 myPoint.y = -myArray(i + 2)
@@ -811,6 +811,8 @@ Public Module mdlExportDXF
 
             Next
 
+        End If
+
             SR = New StreamReader(myAppPath & "DXFTail.txt")
 
             While SR.EndOfStream = False
@@ -820,8 +822,6 @@ Public Module mdlExportDXF
             SR.Close()
 
             SW.Close()
-
-        End If
 
     End Sub
 

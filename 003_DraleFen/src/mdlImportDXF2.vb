@@ -513,7 +513,7 @@ badExit:
         Friend Color As System.Drawing.Color
         Friend Sub New(ByVal inName As String, ByVal inCol As Integer)
             Me.Name = inName
-            Me.Color = Drawing.Color.Black
+            Me.Color = Drawing.Color.FromArgb(inCol)
         End Sub
 
 

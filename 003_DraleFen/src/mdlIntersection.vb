@@ -223,9 +223,8 @@ L2:
         End If
 
         'Write the points to a text file next to the part
-        strFile = Replace(Part.GetPathName, ".sldprt", ".txt")
-        ' Option Compare Text makes the extension match case-insensitive. False overwrites any
-        ' existing text file.
+        strFile = IO.Path.ChangeExtension(Part.GetPathName, ".txt")
+        ' False overwrites any existing text file.
         swStream = New System.IO.StreamWriter(strFile, False)
 
         mySeg = myObj(0)

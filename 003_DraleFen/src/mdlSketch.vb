@@ -760,7 +760,7 @@ myRemember:
     ''' Requires at least one face, and myTran must be parallel to myFaces. It returns the centres
     ''' of all faces as one flat x,y,z list in chain order.
     ''' </summary>
-    Function GetSplinePointsAlongSweptSurfaces(ByVal myFaces As List(Of Face2), ByVal myTran As List(Of MathTransform), Optional ByVal myTotalLength As Double = 0) As List(Of Double)
+    Function GetSplinePointsAlongSweptSurfaces(ByVal myFaces As List(Of Face2), ByVal myTran As List(Of MathTransform), Optional ByRef myTotalLength As Double = 0) As List(Of Double)
 
         Dim myPtsLists As New List(Of List(Of clsPoint3d))
         Dim myPtsArray As New List(Of List(Of clsPoint3d))
@@ -779,6 +779,7 @@ myRemember:
         Dim myOrientationAtEndOfFace As Boolean
         Dim myTolPoints As New List(Of clsPoint3d)
         Dim myLength As Double
+        myTotalLength = 0
         For i = 0 To myFaces.Count - 1
             myPts = GetSplinePointsAlongSweptSurface(myFaces(i), myTran(i), myLength, , , True)
             myPtsArray.Add(ConvertDoublesToPoints(myPts))

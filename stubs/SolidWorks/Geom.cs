@@ -1,6 +1,6 @@
 // Stand-in for the CAD host's interop (math, features, sketches, bodies, faces, curves, surfaces).
 // Written from the add-ins' callers, not from the vendor library. Units metres and radians. Kept plain:
-// curves are polylines or circles, surfaces planes, cylinders or tori; a later issue deepens the geometry.
+// curves are polylines or circles, surfaces planes, cylinders, tori or tubes swept along a polyline.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -19,6 +19,8 @@ internal static class V
     public static double[] Unit(double[] a) { var l = Len(a); return l < 1e-15 ? new double[] { 0, 0, 1 } : Mul(a, 1 / l); }
     public static double[] Perp(double[] ax) => Unit(Cross(ax, Math.Abs(ax[0]) < 0.9 ? new double[] { 1, 0, 0 } : new double[] { 0, 1, 0 }));
     public static double[] P(double[] a, int i) => new[] { a[i], a[i + 1], a[i + 2] };
+    /// <summary>The unit direction at angle t round the axis ax (0 at Perp(ax)).</summary>
+    public static double[] Ring(double[] ax, double t) => Add(Mul(Perp(ax), Math.Cos(t)), Cross(ax, Perp(ax)), Math.Sin(t));
 }
 
 // ---- math ----
@@ -175,7 +177,7 @@ public class FeatureManager
         return r;
     }
 
-    /// <summary>Sweeps the circle of the profile sketch (mark 1) along the path sketch (mark 4): a side face and
+    /// <summary>Sweeps the circle of the profile sketch (mark 1) along the path sketch (mark 4): a tube side face and
     /// two circular caps, areas from the radius and path length.</summary>
     public Feature InsertProtrusionSwept3(params object[] Options)
     {
@@ -186,13 +188,14 @@ public class FeatureManager
         if (arc == null || path == null || path.Segments.Count == 0) return null;
         double r = arc.Radius, len = path.Segments.Sum(s => s.GetLength());
         var f = new Feature(doc.T, "Sweep" + (doc.T.Features.Count(x => x.Type == "Sweep") + 1), "Sweep");
-        f.Faces.Add(new Face2 { Feature = f, Area = 2 * Math.PI * r * len });
-        foreach (var end in new[] { path.Segments.First(), path.Segments.Last() })
+        var pts = path.Segments.SelectMany(g => { var c = g.GetCurve(); return Enumerable.Range(0, 33).Select(i => c.Eval(c.T0 + (c.T1 - c.T0) * i / 32)); }).ToArray();
+        var side = Face2.OnSurface(Surface.Sweep(pts, r), 0, 2 * Math.PI, 0, Curve.Poly(pts).T1);
+        side.Feature = f; side.Area = 2 * Math.PI * r * len; side.Doc = doc.T;
+        f.Faces.Add(side);
+        foreach (var c in new[] { path.Segments.First().GetCurve(), path.Segments.Last().GetCurve() })
         {
-            var c = end.GetCurve();
-            double t = end == path.Segments.First() ? c.T0 : c.T1;
-            var e = c.Evaluate2(t, 1);
-            var cap = new Face2 { Feature = f, Area = Math.PI * r * r, Surface = Surface.Plane(V.P(e, 0), V.P(e, 3)) };
+            var e = c.Evaluate2(f.Faces.Count == 1 ? c.T0 : c.T1, 1);
+            var cap = new Face2 { Feature = f, Area = Math.PI * r * r, Surface = Surface.Plane(V.P(e, 0), V.P(e, 3)), Doc = doc.T };
             cap.Edges.Add(new Edge(Curve.Circle(V.P(e, 0), V.P(e, 3), r)));
             f.Faces.Add(cap);
         }
@@ -283,7 +286,7 @@ public class Face2 : Entity
     public object GetEdges() => Edges.Count == 0 ? null : Edges.Cast<object>().ToArray();
     public object GetLoops() => Edges.Count == 0 ? null : Edges.Select(e => (object)new Loop2(e)).ToArray();
     public double[] GetUVBounds() => UV.ToArray();
-    public Feature GetFeature() => Feature;
+    public Feature GetFeature() => Feature ??= new Feature(Doc, "Body", "BaseBody"); // host-made faces: their body's feature
     public double GetArea() => Area ?? Tris().Select(t => V.Len(V.Cross(V.Sub(t[1], t[0]), V.Sub(t[2], t[0]))) / 2).Sum();
     public object GetTessTriangles(bool NoConversion) { var t = Tris().SelectMany(x => x.SelectMany(p => p)).ToArray(); return t.Length == 0 ? null : t; }
 
@@ -341,13 +344,15 @@ public class Body2
     }
 
     public Body2 CreateBodyFromSurfaces() => this;
-    public object GetExcessBodyArray() => null;
+    /// <summary>Stitching is not modelled: the surfaces made come back as one body.</summary>
+    public object GetExcessBodyArray() => Faces.Count == 0 ? null : new object[] { this };
 }
 
 public class Modeler { }
 
-/// <summary>Kind plane (P: origin, normal), cylinder (origin, axis, radius), torus (centre, axis, major, minor radius).
-/// Cylinder u = angle, v = distance along the axis; torus u = angle about the axis, v = angle round the tube.</summary>
+/// <summary>Kind plane (P: origin, normal), cylinder (origin, axis, radius), torus (centre, axis, major, minor radius),
+/// sweep (radius, then the path's polyline points: a tube). Cylinder u = angle, v = distance along the axis; torus u = angle
+/// about the axis, v = angle round the tube; sweep u = angle round the tube, v = distance along the path.</summary>
 public class Surface
 {
     public readonly string Kind;
@@ -356,6 +361,8 @@ public class Surface
     public static Surface Plane(double[] origin, double[] normal) => new Surface("plane", origin.Concat(V.Unit(normal)).ToArray());
     public static Surface Cylinder(double[] origin, double[] axis, double r) => new Surface("cylinder", origin.Concat(V.Unit(axis)).Concat(new[] { r }).ToArray());
     public static Surface Torus(double[] centre, double[] axis, double major, double minor) => new Surface("torus", centre.Concat(V.Unit(axis)).Concat(new[] { major, minor }).ToArray());
+    public static Surface Sweep(double[][] path, double r) => new Surface("sweep", new[] { r }.Concat(path.SelectMany(p => p)).ToArray());
+    internal Curve Path => Curve.Poly(Enumerable.Range(0, (P.Length - 1) / 3).Select(i => V.P(P, 1 + 3 * i)).ToArray());
 
     public bool IsPlane() => Kind == "plane";
     public bool IsCylinder() => Kind == "cylinder";
@@ -367,12 +374,13 @@ public class Surface
     double[] A => V.P(P, 3);
     double[] E1 => V.Perp(A);
     double[] E2 => V.Cross(A, E1);
-    double[] Dir(double t) => V.Add(V.Mul(E1, Math.Cos(t)), E2, Math.Sin(t));
+    double[] Dir(double t) => V.Ring(A, t);
 
     internal double[] Eval(double u, double v)
     {
         if (Kind == "plane") return V.Add(V.Add(O, E1, u), E2, v);
         if (Kind == "cylinder") return V.Add(V.Add(O, Dir(u), P[6]), A, v);
+        if (Kind == "sweep") { var e = Path.Evaluate2(v, 1); return V.Add(V.P(e, 0), V.Ring(V.Unit(V.P(e, 3)), u), P[0]); }
         var d = Dir(u);
         return V.Add(V.Add(V.Add(O, d, P[6]), d, P[7] * Math.Cos(v)), A, P[7] * Math.Sin(v));
     }
@@ -384,7 +392,7 @@ public class Surface
     public double[] Parameterization()
     {
         int pu = Kind == "plane" ? 13700 : 13701, pv = Kind == "torus" ? 13701 : 13700;
-        return new[] { 0, pu == 13701 ? 2 * Math.PI : 1, 0, pv == 13701 ? 2 * Math.PI : 1, Pack(pu, pv), Pack(pu, pv), 0, 0, 0, 0, 0 };
+        return new[] { 0, pu == 13701 ? 2 * Math.PI : 1, 0, pv == 13701 ? 2 * Math.PI : Kind == "sweep" ? Path.T1 : 1, Pack(pu, pv), Pack(pu, pv), 0, 0, 0, 0, 0 };
     }
 
     /// <summary>UorV False: the curve at u = value (varying v); True: at v = value (varying u).</summary>
@@ -393,6 +401,7 @@ public class Surface
         double x = Value;
         if (Kind == "plane") return UorV ? Curve.Line(Eval(-1, x), Eval(1, x)) : Curve.Line(Eval(x, -1), Eval(x, 1));
         if (Kind == "cylinder") return UorV ? Curve.Circle(V.Add(O, A, x), A, P[6]) : Curve.Line(Eval(x, 0), Eval(x, 1));
+        if (Kind == "sweep") { var c = Path; var e = c.Evaluate2(x, 1); return UorV ? Curve.Circle(V.P(e, 0), V.P(e, 3), P[0], Eval(0, x)) : Curve.Poly(Enumerable.Range(0, 65).Select(i => Eval(x, c.T1 * i / 64)).ToArray()); }
         if (UorV) return Curve.Circle(V.Add(O, A, P[7] * Math.Sin(x)), A, P[6] + P[7] * Math.Cos(x));
         var d = Dir(x);
         return Curve.Circle(V.Add(O, d, P[6]), V.Cross(A, d), P[7]);
@@ -640,14 +649,15 @@ public class SketchManager
     public void InsertSketch(bool UpdateEditRebuild) => doc.T.ToggleSketch(false);
     public void Insert3DSketch(bool UpdateEditRebuild) => doc.T.ToggleSketch(true);
 
-    /// <summary>The selected edges (or a selected face's edges) become sketch segments, in sketch space.</summary>
+    /// <summary>The selected edges (or a selected face's edges) become sketch segments, in sketch space: full circles, else splines.</summary>
     public bool SketchUseEdge2(bool Chain)
     {
         if (S == null) return false;
         var m = S.ModelToSketchTransform;
         var edges = doc.CurSel.Objects.SelectMany(o => o is Edge e ? new[] { e } : o is Face2 f ? f.Edges.ToArray() : new Edge[0]).ToList();
         foreach (var c in edges.Select(e => e.GetCurve()))
-            S.Add(new SketchSpline { Pts = Enumerable.Range(0, 33).Select(i => S.Pt(m.Apply(c.Eval(c.T0 + (c.T1 - c.T0) * i / 32), true))).ToList() });
+            if (c.IsCircle() && c.T1 - c.T0 > 2 * Math.PI - 1e-9) { var a = S.Pt(m.Apply(c.Eval(c.T0), true)); S.Add(new SketchArc { C = S.Pt(m.Apply(c.C, true)), A = a, B = a }); }
+            else S.Add(new SketchSpline { Pts = Enumerable.Range(0, 33).Select(i => S.Pt(m.Apply(c.Eval(c.T0 + (c.T1 - c.T0) * i / 32), true))).ToList() });
         return edges.Count > 0;
     }
 }
