@@ -39,9 +39,7 @@ Public Class GeometryJobsTests
   End Function
 
   Private Sub Run(dialogFile As String, ParamArray actions() As String)
-    Dim ui As New UiSteps(FileStep(dialogFile))
-    myRunner.Run(actions)
-    ui.Check()
+    UiSteps.Play(Sub() myRunner.Run(actions), FileStep(dialogFile))
   End Sub
 
   Private Shared Function Cube(s As Double) As Body2
@@ -162,9 +160,7 @@ Public Class GeometryJobsTests
     boxes(0).SetSelectionFocus() : myRunner.Run("select face 1")
     boxes(2).SetSelectionFocus() : myRunner.Run("select face 3")
     myApp.Page.Controls.OfType(Of PropertyManagerPageCheckbox).Last().Checked = True ' hide the cable
-    Dim ui As New UiSteps(FileStep(wire))
-    myRunner.Run("page ok")
-    ui.Check()
+    UiSteps.Play(Sub() myRunner.Run("page ok"), FileStep(wire))
     Dim part = myApp.Documents.First(Function(d) d.GetPathName() = wire)
     Assert.Contains(myApp.ActiveDoc.Root.Children, Function(c) c.GetModelDoc() Is part)
     Assert.True(myApp.ActiveDoc.Root.Children(0).Hidden And myApp.ActiveDoc.Root.Children(0).ExcludeFromBOM)
@@ -176,9 +172,7 @@ Public Class GeometryJobsTests
   <Fact> Public Sub Export3DDXFOfAPartWithoutBodiesWritesAnEmptyDrawing()
     Dim dxf = Path.Combine(myTmp, "empty.dxf")
     myRunner.Run("new part")
-    Dim ui As New UiSteps(FileStep(dxf), Sub(f) f.Close()) ' then closes the "No Bodies Found." message
-    myRunner.Run("command Export 3D DXF")
-    ui.Check()
+    UiSteps.Play(Sub() myRunner.Run("command Export 3D DXF"), FileStep(dxf), Sub(f) f.Close()) ' then closes the "No Bodies Found." message
     Assert.Equal(File.ReadAllText(Path.Combine(myAppPath, "DXFHeader.txt")) & File.ReadAllText(Path.Combine(myAppPath, "DXFTail.txt")), File.ReadAllText(dxf))
   End Sub
 End Class

@@ -80,9 +80,7 @@ Public Class PropertyJobsTests
     End Function
 
     Private Sub Run(action As String, ParamArray steps() As Action(Of Form))
-        Dim ui As New UiSteps(steps)
-        myHost.Run(action)
-        ui.Check()
+        UiSteps.Play(Sub() myHost.Run(action), steps)
     End Sub
 
     ''' <summary>Row i's text box, combo box or date picker in frmProperties.</summary>
@@ -452,29 +450,29 @@ Public Class PropertyJobsTests
         UseNumbers("P")
         Start(Prop("Description", 0))
         myHost.Run("new assembly", "addcomponent " & comp)
-        Dim ui As New UiSteps(Sub(f)
-                                  Assert.Equal("C7", CType(f, frmProperties).tNumber.Text)
-                                  Row(Of TextBox)(f, 0).Text = "cap"
-                                  Ok(f)
-                              End Sub)
-        Dim name = myApp.PromptForFilename(comp, 1, 1)
-        ui.Check()
+        Dim name As String = Nothing
+        UiSteps.Play(Sub() name = myApp.PromptForFilename(comp, 1, 1),
+                     Sub(f)
+                         Assert.Equal("C7", CType(f, frmProperties).tNumber.Text)
+                         Row(Of TextBox)(f, 0).Text = "cap"
+                         Ok(f)
+                     End Sub)
         Assert.Equal(Full(myDir & "C7.SLDPRT"), Full(name))
         Assert.Equal("cap", Props(myApp.Documents.Single(Function(d) d.GetTitle() = "c.sldprt"))("Description"))
 
         Directory.CreateDirectory(myDir & "sub")
-        ui = New UiSteps(Sub(f)
-                             CType(f, frmProperties).tLocation.Text = myDir & "sub"
-                             CType(f, frmProperties).btnBrowse.PerformClick()
-                         End Sub,
-                         Sub(f) Press(f, "OK"),
-                         Sub(f) Ok(f),
-                         Sub(f)
-                             Assert.Equal("P0044", CType(f, frmPropertiesSplit).tNumber.Text)
-                             Ok(f)
-                         End Sub)
-        Dim names = myApp.PromptForFileNames({comp, myDir & "other.sldprt"}, {1, 1}, 1)
-        ui.Check()
+        Dim names As String() = Nothing
+        UiSteps.Play(Sub() names = myApp.PromptForFileNames({comp, myDir & "other.sldprt"}, {1, 1}, 1),
+                     Sub(f)
+                         CType(f, frmProperties).tLocation.Text = myDir & "sub"
+                         CType(f, frmProperties).btnBrowse.PerformClick()
+                     End Sub,
+                     Sub(f) Press(f, "OK"),
+                     Sub(f) Ok(f),
+                     Sub(f)
+                         Assert.Equal("P0044", CType(f, frmPropertiesSplit).tNumber.Text)
+                         Ok(f)
+                     End Sub)
         Assert.Equal({Full(myDir & "sub/C7.SLDPRT"), Full(myDir & "sub/P0044.SLDPRT")}, names.Select(AddressOf Full))
     End Sub
 

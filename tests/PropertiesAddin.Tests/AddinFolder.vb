@@ -1,5 +1,3 @@
-Imports System.Runtime.InteropServices
-
 ''' <summary>
 ''' The add-in's folder for one test: Options.txt beside the DLL redirects (TEXTFILESFOLDER) to a folder of the
 ''' test's own, which holds Options.txt, Properties.txt, Numbers.txt and the vault. Everything is put back after.
@@ -129,69 +127,4 @@ N
     Protected Shared Function Row(Of T As Control)(f As Form, i As Integer) As T
         Return CType(f, frmProperties).Panel1.Controls.OfType(Of T)().First(Function(c) CStr(c.Tag) = CStr(i))
     End Function
-End Class
-
-''' <summary>Plays the person at another program's window: key presses sent (X11) to the window of this title.</summary>
-Friend Class XKeys
-    <StructLayout(LayoutKind.Sequential)>
-    Private Structure XKeyEvent
-        Public type As Integer
-        Public serial As IntPtr
-        Public send_event As Integer
-        Public display, window, root, subwindow, time As IntPtr
-        Public x, y, x_root, y_root, state, keycode, same_screen As Integer
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=16)> Public pad() As IntPtr
-    End Structure
-
-    Private Declare Function XOpenDisplay Lib "libX11.so.6" (name As IntPtr) As IntPtr
-    Private Declare Function XCloseDisplay Lib "libX11.so.6" (d As IntPtr) As Integer
-    Private Declare Function XDefaultRootWindow Lib "libX11.so.6" (d As IntPtr) As IntPtr
-    Private Declare Function XQueryTree Lib "libX11.so.6" (d As IntPtr, w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef n As Integer) As Integer
-    Private Declare Function XFetchName Lib "libX11.so.6" (d As IntPtr, w As IntPtr, ByRef name As IntPtr) As Integer
-    Private Declare Function XFree Lib "libX11.so.6" (p As IntPtr) As Integer
-    Private Declare Function XStringToKeysym Lib "libX11.so.6" (s As String) As IntPtr
-    Private Declare Function XKeysymToKeycode Lib "libX11.so.6" (d As IntPtr, k As IntPtr) As Byte
-    Private Declare Function XSendEvent Lib "libX11.so.6" (d As IntPtr, w As IntPtr, propagate As Integer, mask As IntPtr, ByRef e As XKeyEvent) As Integer
-    Private Declare Function XFlush Lib "libX11.so.6" (d As IntPtr) As Integer
-
-    Private Shared Function Find(d As IntPtr, w As IntPtr, title As String) As IntPtr
-        Dim name, r, p, c As IntPtr, n As Integer
-        If XFetchName(d, w, name) <> 0 AndAlso name <> IntPtr.Zero Then
-            Dim s = Marshal.PtrToStringAnsi(name)
-            XFree(name)
-            If s = title Then Return w
-        End If
-        If XQueryTree(d, w, r, p, c, n) = 0 Then Return IntPtr.Zero
-        Dim found = IntPtr.Zero
-        For i = 0 To n - 1
-            If found = IntPtr.Zero Then found = Find(d, Marshal.ReadIntPtr(c, i * IntPtr.Size), title)
-        Next
-        If c <> IntPtr.Zero Then XFree(c)
-        Return found
-    End Function
-
-    ''' <summary>Waits (up to a minute) for the window and two seconds more, then presses and releases each key, half a second apart.</summary>
-    Public Shared Sub Press(title As String, ParamArray keys() As String)
-        Dim d = XOpenDisplay(IntPtr.Zero)
-        Try
-            Dim w = IntPtr.Zero
-            For t = 1 To 120
-                w = Find(d, XDefaultRootWindow(d), title)
-                If w <> IntPtr.Zero Then Exit For
-                Threading.Thread.Sleep(500)
-            Next
-            If w = IntPtr.Zero Then Throw New TimeoutException("no window " & title)
-            Threading.Thread.Sleep(2000)
-            For Each k In keys
-                Dim e As New XKeyEvent With {.display = d, .window = w, .root = XDefaultRootWindow(d), .send_event = 1, .same_screen = 1,
-                                             .keycode = XKeysymToKeycode(d, XStringToKeysym(k)), .pad = New IntPtr(15) {}}
-                e.type = 2 : XSendEvent(d, w, 1, New IntPtr(1), e)
-                e.type = 3 : XSendEvent(d, w, 1, New IntPtr(2), e)
-                XFlush(d)
-                Threading.Thread.Sleep(500)
-            Next
-        Finally
-            XCloseDisplay(d)
-        End Try
-    End Sub
 End Class

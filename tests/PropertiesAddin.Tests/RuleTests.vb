@@ -44,9 +44,7 @@ Public Class RuleTests
         swApp.SetCurrentWorkingDirectory(myDir)
         Part = swApp.NewDocument("Part.prtdot", 0, 0, 0)
         isNew = True : isVirtual = False : isVirtualSave = False : isNewConfig = False : myConfig = ""
-        Dim ui As New UiSteps(steps)
-        ShowForm = New frmProperties().ShowDialog()
-        ui.Check()
+        UiSteps.Play(Sub() ShowForm = New frmProperties().ShowDialog(), steps)
     End Function
 
     <Fact>

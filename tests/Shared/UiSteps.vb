@@ -37,6 +37,13 @@ Public Class UiSteps
                                  End Sub))
     End Sub
 
+    ''' <summary>Runs the modal code while the steps play, then throws what a step found wrong.</summary>
+    Public Shared Sub Play(modal As Action, ParamArray steps() As Action(Of Form))
+        Dim ui As New UiSteps(steps)
+        modal()
+        ui.Check()
+    End Sub
+
     ''' <summary>Throws what a step found wrong, once the modal code has returned.</summary>
     Public Sub Check()
         myTimer.Stop()

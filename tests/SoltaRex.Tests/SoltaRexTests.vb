@@ -23,9 +23,7 @@ Public Class SoltaRexTests
     End Sub
 
     Private Sub RunMain(ParamArray steps() As Action(Of Form))
-        Dim ui As New UiSteps(steps)
-        mdlGlobals.Main()
-        ui.Check()
+        UiSteps.Play(AddressOf mdlGlobals.Main, steps)
     End Sub
 
     <Fact>
@@ -86,9 +84,7 @@ Public Class SoltaRexTests
         For Each options In {"Other,value", Nothing}
             If options Is Nothing Then File.Delete(myDir & "Options.txt") Else File.WriteAllText(myDir & "Options.txt", options)
             mdlGlobals.myTextFileFolder = ""
-            Dim ui As New UiSteps(Sub(f) f.Close())
-            Assert.False(mdlGlobals.ReadOptions())
-            ui.Check()
+            UiSteps.Play(Sub() Assert.False(mdlGlobals.ReadOptions()), Sub(f) f.Close())
         Next
     End Sub
 End Class
