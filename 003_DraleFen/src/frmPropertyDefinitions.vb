@@ -108,6 +108,18 @@ Public Class frmPropertyDefinitions
     End Sub
 
     ''' <summary>
+    ''' Defaults for a new row: string format 0, number format 5, date "dd/MM/yyyy", and no
+    ''' database link.
+    ''' </summary>
+    Private Sub AddRowDefaults()
+        myFormatStrings.Add(CStr(0))
+        myFormatNumbers.Add(CStr(5))
+        myFormatDates.Add("dd/MM/yyyy")
+        myDBConnections.Add("")
+        myDBQueries.Add("")
+    End Sub
+
+    ''' <summary>
     ''' Must run before any AddRow, because AddRow copies position, size and items from the row
     ''' above. Row 0 gets AddRow's defaults; with Nothing, only row 0 is registered and left empty.
     ''' </summary>
@@ -122,11 +134,7 @@ Public Class frmPropertyDefinitions
         myArrows.Add(btnUp0)
         myRemoves.Add(btnRemove0)
 
-        myFormatStrings.Add(CStr(0))
-        myFormatNumbers.Add(CStr(5))
-        myFormatDates.Add("dd/MM/yyyy")
-        myDBConnections.Add("")
-        myDBQueries.Add("")
+        AddRowDefaults()
 
         If myProp Is Nothing Then Exit Sub
 
@@ -248,13 +256,7 @@ Public Class frmPropertyDefinitions
         AddHandler myButton.Click, AddressOf btnFormat0_Click
         Panel1.Controls.Add(myButton)
         myFormats.Add(myButton)
-        ' Defaults for a new row: string format 0, number format 5, date "dd/MM/yyyy", and no
-        ' database link.
-        myFormatStrings.Add(CStr(0))
-        myFormatNumbers.Add(CStr(5))
-        myFormatDates.Add("dd/MM/yyyy")
-        myDBConnections.Add("")
-        myDBQueries.Add("")
+        AddRowDefaults()
 
         myButton = New Button
         myButton.Tag = row
