@@ -755,7 +755,6 @@ Public Module mdlExportDXF
                     myFace = myFaces(j)
 
                     myArray = myFace.GetTessTriangles(False)
-                    If myArray IsNot Nothing Then myArray = CType(myArray, Double()).Select(Function(v) v * 1000).ToArray()
 
                     'This returns X,Y,Z - X,Y,Z - X,Y,Z continuing until whole face is done. (N of coords = N of Triangles * 9
                     If myArray Is Nothing = False Then
@@ -798,6 +797,8 @@ Public Module mdlExportDXF
                                 myPoint.y = -myArray(i + 2)
                                 myPoint.z = myArray(i + 1)
                                 myPoints.Add(myPoint)
+                                ' API lengths are in metres; the file is in millimetres.
+                                myPoints.ForEach(Sub(p) p.Scale(1000))
 
                                 OutputFace(SW, myPoints)
                                 i += 9
