@@ -83,8 +83,8 @@ Public Class frmSoltaRex
             myWriter.Close()
         Catch ex As Exception
             MsgBox("Failed to access number register. Possibly another user is currently generating a number. Please try again.")
-            ' tNumber and lastNumber are left untouched here, so nothing is reserved for this
-            ' prefix.
+            ' Nothing is reserved for this prefix, so no number is shown for OK to write.
+            tNumber.Text = ""
             Exit Sub
         End Try
 
@@ -145,6 +145,15 @@ Public Class frmSoltaRex
 
         lastNumber = ""
 
+    End Sub
+
+    ''' <summary>
+    ''' Hands back a number reserved earlier, e.g. AB0013: the register of its prefix holds its digits.
+    ''' </summary>
+    Friend Sub ReleaseNumber(ByVal myNumber As String)
+        lastPrefix = NumberPrefix(myNumber)
+        lastNumber = Mid(myNumber, Len(lastPrefix) + 1)
+        DeleteLastNumber()
     End Sub
 
     Private Sub cPrefix_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cPrefix.SelectedIndexChanged

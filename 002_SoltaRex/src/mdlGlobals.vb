@@ -11,7 +11,7 @@ Module mdlGlobals
     ''' <summary>
     ''' Without the options nothing can run, so the program ends here.
     ''' </summary>
-    Sub Main()
+    Sub Main(ByVal cmdArgs() As String)
         If ReadOptions() = False Then End
 
         Try
@@ -19,6 +19,12 @@ Module mdlGlobals
             If File.Exists(myAppPath & "Output.txt") Then File.Delete(myAppPath & "Output.txt")
 
             Dim MyNumber As New frmSoltaRex
+            ' An add-in hands back a number it did not use as the only argument: it is released
+            ' from its prefix's register and no window is shown.
+            If cmdArgs.Length > 0 Then
+                MyNumber.ReleaseNumber(cmdArgs(0))
+                Exit Sub
+            End If
             ' The prefix list must be filled before Input.txt is read, or no prefix can be
             ' matched.
             MyNumber.Populate()
@@ -39,23 +45,13 @@ Module mdlGlobals
                         If mySplit(1) = "" Then Continue Do
                         If mySplit(0) = "Number" Then
                             Dim curNum As String
-                            Dim myIndex As Integer
                             Dim curPrefix As String
                             curNum = mySplit(1)
-                            curPrefix = ""
 
                             ' Shows the given number without reserving it in any register.
                             MyNumber.tNumber.Text = curNum
 
-                            ' The prefix is everything before the first digit, so AB0042 gives AB.
-                            ' A leading digit gives no prefix, and a value with no digit at all is
-                            ' taken whole.
-                            For myIndex = 1 To Len(curNum)
-                                If IsNumeric(Mid(curNum, myIndex, 1)) Then Exit For
-                            Next
-                            If myIndex > 1 Then
-                                curPrefix = Left(curNum, myIndex - 1)
-                            End If
+                            curPrefix = NumberPrefix(curNum)
 
                             ' Only a prefix already in the list is selected.
                             If curPrefix <> "" Then
@@ -97,6 +93,21 @@ Module mdlGlobals
 
     End Sub
 
+    ''' <summary>
+    ''' The prefix is everything before the first digit, so AB0042 gives AB. A leading digit gives no
+    ''' prefix, and a value with no digit at all is taken whole.
+    ''' </summary>
+    Function NumberPrefix(ByVal curNum As String) As String
+        Dim myIndex As Integer
+        NumberPrefix = ""
+        For myIndex = 1 To Len(curNum)
+            If IsNumeric(Mid(curNum, myIndex, 1)) Then Exit For
+        Next
+        If myIndex > 1 Then
+            NumberPrefix = Left(curNum, myIndex - 1)
+        End If
+    End Function
+
     Function ReadOptions() As Boolean
         'Check if options.txt file exists, if not warn the user
 
@@ -132,6 +143,8 @@ Module mdlGlobals
             MsgBox("Error reading Options.txt file")
             ReadOptions = False
         Else
+            ' A relative folder is taken from the exe's folder, whatever folder it is started from.
+            If Not IO.Path.IsPathRooted(myTextFileFolder) Then myTextFileFolder = myAppPath & myTextFileFolder
             ReadOptions = True
         End If
     End Function

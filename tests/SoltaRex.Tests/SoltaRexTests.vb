@@ -23,7 +23,7 @@ Public Class SoltaRexTests
     End Sub
 
     Private Sub RunMain(ParamArray steps() As Action(Of Form))
-        UiSteps.Play(AddressOf mdlGlobals.Main, steps)
+        UiSteps.Play(Sub() mdlGlobals.Main({}), steps)
     End Sub
 
     <Fact>
@@ -41,6 +41,35 @@ Public Class SoltaRexTests
                 End Sub)
         Assert.Equal({"Number,CD0002", "Prefix,CD"}, File.ReadAllLines(myDir & "Output.txt"))
         Assert.Equal({"0001", "0002"}, Register("CD"))
+    End Sub
+
+    <Fact>
+    Public Sub ShippedOptionsWorkFromAnotherFolder()
+        ' The shipped Options.txt names Data relative to the exe, and the program starts elsewhere.
+        File.Copy(myDir & "../../../../../002_SoltaRex/src/Options.txt", myDir & "Options.txt", True)
+        Dim here = Environment.CurrentDirectory
+        Environment.CurrentDirectory = myFolder
+        RunMain(Sub(f) Pick(f, 0),
+                Sub(f)
+                    Assert.Equal("AB0001", CType(f, frmSoltaRex).tNumber.Text)
+                    Assert.Equal({"0001"}, File.ReadAllLines(myDir & "Data/AB Numbers.txt"))
+                    f.Close()
+                End Sub)
+        Environment.CurrentDirectory = here
+        Assert.Empty(File.ReadAllLines(myDir & "Data/AB Numbers.txt"))
+        Assert.False(File.Exists(myDir & "Data/AB Numbers2.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub NumberArgumentIsReleasedWithoutWindow()
+        Dim shown As Boolean
+        UiSteps.Play(Sub() mdlGlobals.Main({"AB00041"}),
+                     Sub(f)
+                         shown = True
+                         f.Close()
+                     End Sub)
+        Assert.False(shown)
+        Assert.Equal({"0040"}, Register("AB"))
     End Sub
 
     <Fact>
@@ -79,6 +108,13 @@ Public Class SoltaRexTests
                 End Sub)
         Assert.True(sawMessage)
         Assert.False(File.Exists(myDir & "Output.txt"))
+
+        ' A register that cannot be opened: after its message OK finds no number to write.
+        File.Delete(myFolder & "/CD Numbers.txt")
+        RunMain(Sub(f) Pick(f, 0), Sub(f) Pick(f, 1), Sub(f) f.Close(),
+                Sub(f) CType(f, frmSoltaRex).Button1.PerformClick(), Sub(f) f.Close(), Sub(f) f.Close())
+        Assert.False(File.Exists(myDir & "Output.txt"))
+        Assert.Equal({"0040", "00041"}, Register("AB"))
 
         ' Options.txt without TextFileFolder, then no Options.txt: the program cannot start.
         For Each options In {"Other,value", Nothing}
