@@ -773,32 +773,30 @@ Public Module mdlExportDXF
                                 ' Axes are remapped as DXF X = model X, DXF Y = -model Z, DXF Z =
                                 ' model Y, in millimetres.
                                 myPoint = New clsPoint3d
-                                myPoint.x = myArray(i)
-                                myPoint.y = -myArray(i + 2)
-                                myPoint.z = myArray(i + 1)
+                                myPoint.x = myArray(i) * 1000
+                                myPoint.y = -myArray(i + 2) * 1000
+                                myPoint.z = myArray(i + 1) * 1000
                                 myPoints.Add(myPoint)
 
                                 myPoint = New clsPoint3d
-                                myPoint.x = myArray(i + 3)
-                                myPoint.y = -myArray(i + 5)
-                                myPoint.z = myArray(i + 4)
+                                myPoint.x = myArray(i + 3) * 1000
+                                myPoint.y = -myArray(i + 5) * 1000
+                                myPoint.z = myArray(i + 4) * 1000
                                 myPoints.Add(myPoint)
 
                                 myPoint = New clsPoint3d
-                                myPoint.x = myArray(i + 6)
-                                myPoint.y = -myArray(i + 8)
-                                myPoint.z = myArray(i + 7)
+                                myPoint.x = myArray(i + 6) * 1000
+                                myPoint.y = -myArray(i + 8) * 1000
+                                myPoint.z = myArray(i + 7) * 1000
                                 myPoints.Add(myPoint)
 
                                 ' The first corner is added again so the triangle fills all four
                                 ' corners of a 3DFACE.
                                 myPoint = New clsPoint3d
-                                myPoint.x = myArray(i)
-                                myPoint.y = -myArray(i + 2)
-                                myPoint.z = myArray(i + 1)
+                                myPoint.x = myArray(i) * 1000
+                                myPoint.y = -myArray(i + 2) * 1000
+                                myPoint.z = myArray(i + 1) * 1000
                                 myPoints.Add(myPoint)
-                                ' API lengths are in metres; the file is in millimetres.
-                                myPoints.ForEach(Sub(p) p.Scale(1000))
 
                                 OutputFace(SW, myPoints)
                                 i += 9
@@ -814,15 +812,15 @@ Public Module mdlExportDXF
 
         End If
 
-            SR = New StreamReader(myAppPath & "DXFTail.txt")
+        SR = New StreamReader(myAppPath & "DXFTail.txt")
 
-            While SR.EndOfStream = False
-                SW.WriteLine(SR.ReadLine)
-            End While
+        While SR.EndOfStream = False
+            SW.WriteLine(SR.ReadLine)
+        End While
 
-            SR.Close()
+        SR.Close()
 
-            SW.Close()
+        SW.Close()
 
     End Sub
 
