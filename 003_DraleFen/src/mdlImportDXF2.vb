@@ -143,8 +143,7 @@ Module mdlImportDXF2
             MyModel.SetDisplayWhenAdded(False)
 
             For i = 0 To DXFPoints3d.Count - 1
-                ' Points and lines go in as (x, z, -y), so DXF Z becomes model Y. Faces keep DXF
-                ' axes unchanged, so the two groups do not line up unless Z is zero.
+                ' Points and lines go in as (x, z, -y), as the faces do, so DXF Z becomes model Y.
                 MyModel.CreatePoint2(DXFPoints3d(i).x / 1000, DXFPoints3d(i).z / 1000, -DXFPoints3d(i).y / 1000)
             Next
 
@@ -451,7 +450,7 @@ addFace:
                     ' a closed 3D sketch like a 3DFACE.
                     Faces3D.Add(New clsSketch3d)
                     For i = 0 To myVert.Count - 1
-                        Faces3D(Faces3D.Count - 1).AddPoint(New clsPoint3d(myVert(i).x, myVert(i).y, myVert(i).z))
+                        Faces3D(Faces3D.Count - 1).AddPoint(New clsPoint3d(myVert(i).x, myVert(i).z, -myVert(i).y))
                     Next
 
 
@@ -492,7 +491,7 @@ addFace:
                     ' The last corner read is left out of the face. With four corners, the face
                     ' gets three points.
                     For i = 0 To myVert.Count - 2
-                        Faces3D(Faces3D.Count - 1).AddPoint(New clsPoint3d(myVert(i).x, myVert(i).y, myVert(i).z))
+                        Faces3D(Faces3D.Count - 1).AddPoint(New clsPoint3d(myVert(i).x, myVert(i).z, -myVert(i).y))
                     Next
 
                 End If

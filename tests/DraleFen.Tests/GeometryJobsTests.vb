@@ -73,9 +73,9 @@ Public Class GeometryJobsTests
     Assert.EndsWith("EOF", text.TrimEnd())
     myRunner.Run("new part")
     Run(dxf, "command Import 3D DXF")
-    Dim faces = myApp.ActiveDoc.Bodies.SelectMany(Function(b) b.Faces).ToList()
-    Assert.Equal(12, faces.Count)
-    Assert.Equal(6 * 0.0001, faces.Sum(Function(f) f.GetArea()), 9)
+    ' each face back at its place: the same triangles, corner by corner
+    Dim places = Function(fs As IEnumerable(Of Face2)) fs.SelectMany(Function(f) CType(f.GetTessTriangles(False), Double())).Select(Function(v) Math.Round(v, 9))
+    Assert.Equal(places(Cube(0.01).Faces), places(myApp.ActiveDoc.Bodies.SelectMany(Function(b) b.Faces)))
   End Sub
 
   <Fact> Public Sub Import3DDXFReadsLayersPointsLinesPolylinesAndFaces()
