@@ -155,8 +155,8 @@ public class FeatureManager
         MathTransform f;
         if ((c1 & 16) != 0 && plane != null && seg != null)
         {
-            var c = seg.GetCurve();
-            var a = c.Eval(c.T0); var b = c.Eval(c.T1);
+            var c = seg.GetCurve(); var m = seg.GetSketch().ModelToSketchTransform.Inverse(); // the line's ends in model space
+            var a = m.Apply(c.Eval(c.T0), true); var b = m.Apply(c.Eval(c.T1), true);
             double ang = (c1 & 256) != 0 ? -v1 : v1;
             var rot = new MathUtility().CreateTransformRotateAxis(new MathPoint(a), new MathVector { ArrayData = V.Sub(b, a) }, ang);
             var d = plane.Frame.ArrayData;

@@ -151,7 +151,7 @@ Public Class GeometryJobsTests
   End Sub
 
   <Fact> Public Sub TwistedPairMakesANewPartWithTheWireAndItsLength()
-    Dim tube = Function(z0 As Double, z1 As Double) "FACE" & vbTab & "S sweep " & String.Join(" ", {0, 2 * Math.PI, 0, z1 - z0, 0.004, 0, 0, z0, 0, 0, z1}.Select(Function(x) x.ToString("R", Globalization.CultureInfo.InvariantCulture)))
+    Dim tube = Function(z0 As Double, z1 As Double) "FACE" & vbTab & "S sweep " & String.Join(" ", {0, 2 * Math.PI, 0, z1 - z0, 0.004, 0.2, 0.1, z0, 0.2, 0.1, z1}.Select(Function(x) x.ToString("R", Globalization.CultureInfo.InvariantCulture)))
     Dim cable = Path.Combine(myTmp, "cable.SLDPRT"), asm = Path.Combine(myTmp, "loom.SLDASM"), wire = Path.Combine(myTmp, "wire.SLDPRT")
     File.WriteAllLines(cable, {"TYPE" & vbTab & "1", "BODY", tube(0, 0.02), tube(0.02, 0.12), tube(0.12, 0.14)})
     File.WriteAllLines(asm, {"TYPE" & vbTab & "2", "COMP" & vbTab & "cable-1" & vbTab & cable})
@@ -165,6 +165,10 @@ Public Class GeometryJobsTests
     Assert.Contains(myApp.ActiveDoc.Root.Children, Function(c) c.GetModelDoc() Is part)
     Assert.True(myApp.ActiveDoc.Root.Children(0).Hidden And myApp.ActiveDoc.Root.Children(0).ExcludeFromBOM)
     Assert.Equal(3, part.Features.Where(Function(f) f.Type = "Sweep").Count())
+    ' the wire's profile circle lies half the pair diameter from the start of the cable's main piece
+    Dim profile = part.Features.OfType(Of Sketch).First(Function(k) Not k.Is3D() AndAlso k.Segments.Any(Function(g) g.GetType() = 1))
+    Dim ctr = New MathPoint(profile.Segments(0).GetCurve().CircleParams.Take(3).ToArray()).MultiplyTransform(profile.ModelToSketchTransform.Inverse()).ArrayData
+    Assert.Equal(0.004, Math.Sqrt((ctr(0) - 0.2) ^ 2 + (ctr(1) - 0.1) ^ 2 + (ctr(2) - 0.02) ^ 2), 9)
     ' the helix (main 0.1 m, two turns round a 8 mm cable) and the start and end pieces (0.02 m each), in mm
     Assert.Equal(1000 * (Math.Sqrt(0.01 + (Math.PI * 0.008 * 2) ^ 2) + 0.04), CDbl(part.Extension("").Items.Single(Function(p) p.Name = "Length").Value), 6)
   End Sub
