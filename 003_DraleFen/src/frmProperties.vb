@@ -472,14 +472,6 @@ Public Class frmProperties
             myCustPropMgr = Part.Extension.CustomPropertyManager(myConfig)
         End If
 
-        For i = 1 To myText.Count - 1
-            RemoveHandler myText(i).TextChanged, AddressOf Text1_TextChanged
-            RemoveHandler myCombo(i).TextChanged, AddressOf Combo1_SelectedIndexChanged
-            RemoveHandler myCombo(i).SelectedIndexChanged, AddressOf Combo1_SelectedIndexChanged
-            RemoveHandler myDate(i).ValueChanged, AddressOf Date1_Change
-
-        Next
-
         'save window position
         SaveSetting("DraleFen", "PropertySettings", "WindowLeft", Me.Left)
         ' Position and size are saved on every close, even a cancelled one, and restored in
@@ -668,6 +660,18 @@ Public Class frmProperties
             End If
 
         End If
+    End Sub
+
+    ' Only once the form has closed: after a refused OK its rows stay live.
+    Private Sub frmProperties_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        Dim i As Integer
+        For i = 1 To myText.Count - 1
+            RemoveHandler myText(i).TextChanged, AddressOf Text1_TextChanged
+            RemoveHandler myCombo(i).TextChanged, AddressOf Combo1_SelectedIndexChanged
+            RemoveHandler myCombo(i).SelectedIndexChanged, AddressOf Combo1_SelectedIndexChanged
+            RemoveHandler myDate(i).ValueChanged, AddressOf Date1_Change
+
+        Next
     End Sub
 
     Private Sub Text1_TextChanged(ByVal sender As Object, ByVal eventArgs As EventArgs) Handles Text1.TextChanged

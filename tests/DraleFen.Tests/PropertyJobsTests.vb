@@ -141,6 +141,25 @@ Public Class PropertyJobsTests
         Assert.Equal("Steel A", myApp.ActiveDoc.Material)
         Assert.Equal("lib", myApp.ActiveDoc.MaterialDatabase)
     End Sub
+    <Fact>
+    Public Sub RefusedOkLeavesTheRowsLive()
+        Dim file = MakeDoc("r.sldprt")
+        Start(Prop("Description", 0, True), Prop("Material", 1, list:="Oak|Brass"),
+              Prop("Thickness", 1, True, list:="Material" & vbTab & "Oak" & vbTab & "22|Material" & vbTab & "Brass" & vbTab & "3"))
+        myHost.Run("open " & file)
+        Run("command Custom Properties",
+            Sub(f)
+                Row(Of ComboBox)(f, 1).SelectedIndex = 0
+                Ok(f)
+            End Sub,
+            Sub(f) Answer(f, "OK"),
+            Sub(f)
+                Row(Of TextBox)(f, 0).Text = "shelf"
+                Row(Of ComboBox)(f, 1).SelectedIndex = 1
+                Ok(f)
+            End Sub)
+        Assert.Equal("3", Props(myApp.ActiveDoc)("Thickness"))
+    End Sub
     Private Shared Function Full(file As String) As String
         Return Path.GetFullPath(file.Replace("\", "/"))
     End Function
