@@ -579,13 +579,8 @@ Public Class frmPropertyDefinitions
         Dim myProp As clsProperty
         Dim myBool As Boolean
         Dim myStuff() As String
-        Dim myList As New List(Of String), myLevels As New List(Of Integer), materialsPath As String
+        Dim myList As New List(Of String), myLevels As New List(Of Integer)
         Dim myProperty As String(), myLookup As String, myKey As String, child1 As String, child2 As String, parent As String
-
-        'Read the solidworks material file path
-        materialsPath = swApp.GetUserPreferenceStringValue(28)
-        myStuff = Split(materialsPath, ";")
-        If Not (myStuff Is Nothing) Then materialsPath = myStuff(0)
 
         ' Encoding.Default is the system ANSI code page.
         myReader = New IO.StreamReader(myFile, System.Text.Encoding.Default)
@@ -650,9 +645,9 @@ Public Class frmPropertyDefinitions
                     'The materials list can be specifically triggered by the property being "Material" rather than 
                     'natural code (which might get confused)
                     myProp.PropertyType = 1
-                    ' Entries of a list named "Material" get a material file path appended. For
-                    ' example, "Steel,X" with path C:\M becomes "Steel" & vbTab & "C:\M\solidworks
-                    ' materials.sldmatX". Only the first and last fields are used.
+                    ' Entries of a list named "Material" get a material link in the library.material
+                    ' form frmPropertyMaterial writes. For example, "Steel,X" becomes "Steel" & vbTab &
+                    ' "solidworks materials.X". Only the first and last fields are used.
                     If myName = "Material" Then myBool = True
 
                     'Simple lists. See above for the format
@@ -664,7 +659,7 @@ Public Class frmPropertyDefinitions
                                 myStuff = Split(myLine, ",")
                                 myLine = myStuff(0)
                                 If UBound(myStuff) >= 1 Then
-                                    myLine = myLine & vbTab & materialsPath & "\solidworks materials.sldmat" & myStuff(UBound(myStuff))
+                                    myLine = myLine & vbTab & "solidworks materials." & myStuff(UBound(myStuff))
                                 End If
                             End If
                             myProp.List.Add(myLine)

@@ -556,6 +556,23 @@ Public Class PropertyJobsTests
         Assert.Equal(8, Read(Of clsPropertyDefinitions)(myDir & "Defs.xml").Properties.Count)
     End Sub
     <Fact>
+    Public Sub ImportedMaterialListSetsTheMaterialOfAPart()
+        File.WriteAllLines(myDir & "Properties.txt", {"Material", "LIST", "N", "Steel,S275", "$$END"})
+        Dim part = MakeDoc("m.sldprt")
+        Start()
+        Run("command Property Definitions",
+            Sub(f) CType(f, frmPropertyDefinitions).btnImport.PerformClick(),
+            Sub(f) PickFile(f, myDir & "Properties.txt"),
+            Sub(f) Press(f, "OK"))
+        myHost.Run("open " & part)
+        Run("command Custom Properties",
+            Sub(f)
+                Row(Of ComboBox)(f, 0).SelectedIndex = 0
+                Ok(f)
+            End Sub)
+        Assert.Equal({"solidworks materials", "S275"}, {myApp.ActiveDoc.MaterialDatabase, myApp.ActiveDoc.Material})
+    End Sub
+    <Fact>
     Public Sub HideFormSaveAsTakesTheNumberFromTheNumberProgram()
         Dim num = myDir & "num/"
         Directory.CreateDirectory(num & "reg")
