@@ -98,7 +98,7 @@ Partial Public Class AssemblyEventHandler
                     dr = GetPartNumber(False, False, False)
                 End If
             End If
-        ElseIf EntityType = swNotifyEntityType_e.swNotifyComponent And Not myPropertyOptions.AvoidVirtualParts And myPropertyOptions.EnableProperties Then
+        ElseIf EntityType = swNotifyEntityType_e.swNotifyComponent And Not myPropertyOptions.AvoidVirtualParts And myPropertyOptions.EnableProperties And Not myPropertyOptions.IgnoreProperties Then
             iFeature = iAssembly.FeatureByName(itemName)
             If Not iFeature Is Nothing Then
                 myComp = iFeature.GetSpecificFeature2

@@ -448,6 +448,19 @@ Public Class PropertyJobsTests
     End Sub
 
     <Fact>
+    Public Sub ComponentAddedWithIgnorePropertiesAsksTheVault()
+        Dim comp = MakeDoc("c.sldprt")
+        Dim vault As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        vault.Start()
+        myOptions.IgnoreProperties = True
+        myOptions.SQLConnectionString = "Server=127.0.0.1," & CType(vault.LocalEndpoint, Net.IPEndPoint).Port & ";Connect Timeout=1"
+        Start(Prop("Description", 0))
+        myHost.Run("new assembly", "addcomponent " & comp)
+        Assert.True(vault.Pending()) ' the EPDM lookup reached for its SQL Server, and returned when none answered
+        vault.Stop()
+    End Sub
+
+    <Fact>
     Public Sub DrawingSaveAsAndSaveCopyTheModelPropertiesAndName()
         Dim model = MakeDoc("m.sldprt", "Description", "Shaft", "Number", "M1")
         myOptions.HideDrawingDialog = True
