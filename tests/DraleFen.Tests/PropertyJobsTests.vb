@@ -141,6 +141,25 @@ Public Class PropertyJobsTests
         Assert.Equal("Steel A", myApp.ActiveDoc.Material)
         Assert.Equal("lib", myApp.ActiveDoc.MaterialDatabase)
     End Sub
+    <Fact>
+    Public Sub RefusedOkLeavesTheRowsLive()
+        Dim file = MakeDoc("r.sldprt")
+        Start(Prop("Description", 0, True), Prop("Material", 1, list:="Oak|Brass"),
+              Prop("Thickness", 1, True, list:="Material" & vbTab & "Oak" & vbTab & "22|Material" & vbTab & "Brass" & vbTab & "3"))
+        myHost.Run("open " & file)
+        Run("command Custom Properties",
+            Sub(f)
+                Row(Of ComboBox)(f, 1).SelectedIndex = 0
+                Ok(f)
+            End Sub,
+            Sub(f) Answer(f, "OK"),
+            Sub(f)
+                Row(Of TextBox)(f, 0).Text = "shelf"
+                Row(Of ComboBox)(f, 1).SelectedIndex = 1
+                Ok(f)
+            End Sub)
+        Assert.Equal("3", Props(myApp.ActiveDoc)("Thickness"))
+    End Sub
     Private Shared Function Full(file As String) As String
         Return Path.GetFullPath(file.Replace("\", "/"))
     End Function
@@ -429,6 +448,19 @@ Public Class PropertyJobsTests
     End Sub
 
     <Fact>
+    Public Sub ComponentAddedWithIgnorePropertiesAsksTheVault()
+        Dim comp = MakeDoc("c.sldprt")
+        Dim vault As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        vault.Start()
+        myOptions.IgnoreProperties = True
+        myOptions.SQLConnectionString = "Server=127.0.0.1," & CType(vault.LocalEndpoint, Net.IPEndPoint).Port & ";Connect Timeout=1"
+        Start(Prop("Description", 0))
+        myHost.Run("new assembly", "addcomponent " & comp)
+        Assert.True(vault.Pending()) ' the EPDM lookup reached for its SQL Server, and returned when none answered
+        vault.Stop()
+    End Sub
+
+    <Fact>
     Public Sub DrawingSaveAsAndSaveCopyTheModelPropertiesAndName()
         Dim model = MakeDoc("m.sldprt", "Description", "Shaft", "Number", "M1")
         myOptions.HideDrawingDialog = True
@@ -535,6 +567,23 @@ Public Class PropertyJobsTests
         Assert.Equal("dd/MM/yyyy", defs(6).DateFormat)
         Assert.Equal({"Provider=x", "SELECT [Name] FROM [Suppliers]"}, {defs(7).DBConnectionString, defs(7).DBQuery})
         Assert.Equal(8, Read(Of clsPropertyDefinitions)(myDir & "Defs.xml").Properties.Count)
+    End Sub
+    <Fact>
+    Public Sub ImportedMaterialListSetsTheMaterialOfAPart()
+        File.WriteAllLines(myDir & "Properties.txt", {"Material", "LIST", "N", "Steel,S275", "$$END"})
+        Dim part = MakeDoc("m.sldprt")
+        Start()
+        Run("command Property Definitions",
+            Sub(f) CType(f, frmPropertyDefinitions).btnImport.PerformClick(),
+            Sub(f) PickFile(f, myDir & "Properties.txt"),
+            Sub(f) Press(f, "OK"))
+        myHost.Run("open " & part)
+        Run("command Custom Properties",
+            Sub(f)
+                Row(Of ComboBox)(f, 0).SelectedIndex = 0
+                Ok(f)
+            End Sub)
+        Assert.Equal({"solidworks materials", "S275"}, {myApp.ActiveDoc.MaterialDatabase, myApp.ActiveDoc.Material})
     End Sub
     <Fact>
     Public Sub HideFormSaveAsTakesTheNumberFromTheNumberProgram()
