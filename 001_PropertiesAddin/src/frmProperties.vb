@@ -714,6 +714,19 @@ skipLine:
         End Try
     End Sub
 
+    Private Sub frmProperties_FormClosed(ByVal sender As Object, _
+    ByVal e As System.Windows.Forms.FormClosedEventArgs) _
+    Handles MyBase.FormClosed
+        ' Clear saved documents as they won't unload properly when they're open
+        For i As Integer = 1 To Me.myText.Count - 1
+            RemoveHandler Me.myText(i).TextChanged, AddressOf Text1_TextChanged
+            RemoveHandler Me.myCombo(i).TextChanged, AddressOf Combo1_SelectedIndexChanged
+            RemoveHandler Me.myCombo(i).SelectedIndexChanged, AddressOf Combo1_SelectedIndexChanged
+            RemoveHandler Me.myCombo(i).DropDown, AddressOf Combo1_DropDown
+            RemoveHandler Me.myDate(i).ValueChanged, AddressOf Date1_Change
+        Next
+    End Sub
+
     Private Sub frmProperties_FormClosing(ByVal sender As Object, _
     ByVal e As System.Windows.Forms.FormClosingEventArgs) _
     Handles MyBase.FormClosing
@@ -726,14 +739,6 @@ skipLine:
         Dim newNumber As Double
         Dim singleNumber As Double
         Dim result As DialogResult
-        ' Clear saved documents as they won't unload properly when they're open
-        For i = 1 To Me.myText.Count - 1
-            RemoveHandler Me.myText(i).TextChanged, AddressOf Text1_TextChanged
-            RemoveHandler Me.myCombo(i).TextChanged, AddressOf Combo1_SelectedIndexChanged
-            RemoveHandler Me.myCombo(i).SelectedIndexChanged, AddressOf Combo1_SelectedIndexChanged
-            RemoveHandler Me.myCombo(i).DropDown, AddressOf Combo1_DropDown
-            RemoveHandler Me.myDate(i).ValueChanged, AddressOf Date1_Change
-        Next
         SaveSetting("Properties", "Settings", "WindowLeft", Me.Left)
         SaveSetting("Properties", "Settings", "WindowTop", Me.Top)
         SaveSetting("Properties", "Settings", "WindowHeight", Me.Height)
@@ -1052,7 +1057,7 @@ skipLine:
     Private Sub Combo1_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo1.DropDown
         Dim j As Integer, i As Integer, k As Integer
         Dim myTable As String
-        Dim tDB As New OleDbConnection, mySt As String
+        Dim tDB As OleDbConnection, mySt As String
         Dim myConn As OleDbCommand
         Dim myDataReader As OleDbDataReader
 

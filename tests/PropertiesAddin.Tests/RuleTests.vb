@@ -72,6 +72,26 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub ListsDropDownAndStillUpdateAfterARefusedOk()
+        ShowForm(Sub(f)
+                     Row(Of ComboBox)(f, 3).DroppedDown = True
+                     Row(Of ComboBox)(f, 3).SelectedIndex = 1
+                     Row(Of ComboBox)(f, 3).DroppedDown = False
+                     Assert.Equal({"M6"}, Row(Of ComboBox)(f, 4).Items.Cast(Of String)())
+                     CType(f, frmProperties).tNumber.Text = ""
+                     CType(f, frmProperties).btnOK.PerformClick()
+                 End Sub,
+                 Sub(f) f.Close(),
+                 Sub(f)
+                     CType(f, frmProperties).tNumber.Text = "P1"
+                     Row(Of ComboBox)(f, 3).SelectedIndex = 0
+                     Row(Of ComboBox)(f, 4).SelectedIndex = 1
+                     CType(f, frmProperties).btnOK.PerformClick()
+                 End Sub)
+        Assert.Equal({"Bolt", "M8", "Bolt-M8"}, {GetVariable("Type"), GetVariable("Size"), GetVariable("Code")})
+    End Sub
+
+    <Fact>
     Public Sub NumbersAreReservedPaddedToTheLastLineAndHandedBack()
         Put("Numbers.txt", "0040", "00041")
         Assert.Equal(DialogResult.Cancel, ShowForm(Sub(f)
