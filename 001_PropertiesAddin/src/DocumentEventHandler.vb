@@ -51,6 +51,8 @@ Public MustInherit Class DocumentEventHandler
             RemoveHandler d.NewSelectionNotify, AddressOf h.DrawingDoc_NewSelectionNotify
         End If
         userAddin.DetachModelEventHandler(iDocument)
+        ' With no document Init empties the WithEvents field, which unhooks the Handles events.
+        Init(iSwApp, userAddin, Nothing)
     End Sub
 
     ''' <summary>
