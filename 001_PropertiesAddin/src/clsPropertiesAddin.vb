@@ -103,7 +103,7 @@ Public Class clsPropertiesAddin
         isVirtual = False
         isVirtualSave = True
         isNewConfig = False
-        isNew = True
+        isNew = False
         myConfig = ""
         myVirtualFileName = ""
 
