@@ -598,7 +598,7 @@ Module mdlGlobals
 
     ''' <summary>
     ''' Searches Properties.txt in myTextPath. Each entry has a name line, a type line and a value
-    ''' line. TEXT, REAL, INTEGER and DATE entries have one more line, while LIST and LOOKUP entries
+    ''' line. TEXT, REAL, COMBINE and DATE entries have one more line (DATABASE four), while LIST and LOOKUP entries
     ''' run to a line starting with $$END. Every LOOKUP block is searched for a "name,initials" line
     ''' matching myPerson; the last match wins, and "" is returned when none matches.
     ''' </summary>
@@ -621,7 +621,7 @@ Module mdlGlobals
             If Left(mySearch, 1) <> "'" And mySearch <> "" Then
                 myChar = myS.ReadLine()
                 myVal = myS.ReadLine()
-                If myChar = "TEXT" Or myChar = "REAL" Or myChar = "INTEGER" Then
+                If myChar = "TEXT" Or myChar = "REAL" Or myChar = "COMBINE" Then
                     myChar = myS.ReadLine()
                 ElseIf myChar = "LIST" Then
                     Do Until myS.Peek = -1 Or Left(UCase(myChar), 5) = "$$END"
@@ -641,6 +641,10 @@ Module mdlGlobals
                     Loop
                 ElseIf myChar = "DATE" Then
                     myChar = myS.ReadLine()
+                ElseIf myChar = "DATABASE" Then
+                    For myNum = 1 To 4
+                        myChar = myS.ReadLine()
+                    Next
                 End If
             End If
         Loop

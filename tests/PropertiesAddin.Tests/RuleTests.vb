@@ -69,6 +69,10 @@ Public Class RuleTests
         Assert.Equal("AP", GetInitials("approver"))
         Assert.Equal("JS", GetInitials("JSMITH"))
         Assert.Equal("", GetInitials("nobody"))
+        ' Rows before the lookup are skipped line for line as the form reads them.
+        Put("Properties.txt", "Code", "COMBINE", "N", "A,B", "Quantity", "INTEGER", "N", "Parts", "DATABASE", "N", "c", "t", "f", "f",
+            "Drawn_By", "LOOKUP", "N", "jsmith,JS", "$$END")
+        Assert.Equal("JS", GetInitials("jsmith"))
     End Sub
 
     <Fact>
