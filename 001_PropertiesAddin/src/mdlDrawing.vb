@@ -61,7 +61,9 @@ Module mdlDrawing
         If InStr(UCase(myModel), "SLDASM") Then myType = 2
 
         myView.LoadModel()
+        swApp.DocumentVisible(False, myType)
         myTemp = swApp.OpenDoc6(myModel, myType, swOpenDocOptions_e.swOpenDocOptions_Silent, "", myErrors, myWarnings)
+        swApp.DocumentVisible(True, myType)
         If myTemp Is Nothing Then Exit Sub
 
         myDoc = Part
