@@ -105,7 +105,7 @@ public class SldWorks
     public string PromptForFilename(string suggested, int docType, int cause)
     {
         s.PromptFile = null;
-        int r = Fire(s.Prompt, 0, suggested, docType, cause);
+        int r = Fire(s.Prompt, 0, suggested?.Replace('/', '\\'), docType, cause);
         return r != 0 && !string.IsNullOrEmpty(s.PromptFile) ? s.PromptFile : null;
     }
 
@@ -113,7 +113,7 @@ public class SldWorks
     public string[] PromptForFileNames(string[] suggested, int[] docTypes, int cause)
     {
         s.PromptFiles = null;
-        object n = suggested, t = docTypes;
+        object n = suggested.Select(x => x?.Replace('/', '\\')).ToArray(), t = docTypes;
         int r = Fire(s.PromptMulti, 0, n, t, cause);
         return r != 0 && s.PromptFiles is Array a ? a.Cast<object>().Select(o => o as string).ToArray() : null;
     }

@@ -92,7 +92,7 @@ public class ModelDoc2 : PartDoc, AssemblyDoc, DrawingDoc
         if (path != null) SetPath(path);
     }
 
-    void SetPath(string p) { path = p; title = Path.GetFileName(p.Replace('\\', '/')); }
+    void SetPath(string p) { path = p.Replace('/', '\\'); title = Path.GetFileName(p.Replace('\\', '/')); } // the host's paths have "\" (MONO_IOMAP maps them in file I/O)
     internal ModelDoc2 T => editTarget ?? this;
     internal SelectionMgr CurSel => (App?.ActiveDoc ?? this).SelectionManager;
 

@@ -161,7 +161,7 @@ Public Class GeometryJobsTests
     boxes(2).SetSelectionFocus() : myRunner.Run("select face 3")
     myApp.Page.Controls.OfType(Of PropertyManagerPageCheckbox).Last().Checked = True ' hide the cable
     UiSteps.Play(Sub() myRunner.Run("page ok"), FileStep(wire))
-    Dim part = myApp.Documents.First(Function(d) d.GetPathName() = wire)
+    Dim part = myApp.Documents.First(Function(d) d.GetPathName() = wire.Replace("/", "\"))
     Assert.Contains(myApp.ActiveDoc.Root.Children, Function(c) c.GetModelDoc() Is part)
     Assert.True(myApp.ActiveDoc.Root.Children(0).Hidden And myApp.ActiveDoc.Root.Children(0).ExcludeFromBOM)
     Assert.Equal(3, part.Features.Where(Function(f) f.Type = "Sweep").Count())

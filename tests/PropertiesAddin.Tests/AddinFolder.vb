@@ -6,8 +6,8 @@ Public MustInherit Class AddinFolder
     Implements IDisposable
     Protected Shared ReadOnly myBin As String = Path.GetDirectoryName(GetType(clsPropertiesAddin).Assembly.Location) & "/"
     Protected ReadOnly myRoot As String = Path.Combine(Path.GetTempPath(), "props-" & Guid.NewGuid().ToString("N"))
-    ''' <summary>The folder as the host names folders: ending with "\".</summary>
-    Protected ReadOnly myDir As String = myRoot & "\"
+    ''' <summary>The folder as the host names folders: with "\", ending with "\".</summary>
+    Protected ReadOnly myDir As String = myRoot.Replace("/", "\") & "\"
     Private ReadOnly myShipped As String = File.ReadAllText(myBin & "Options.txt")
     Private ReadOnly myNumberOptions As String = File.ReadAllText(myBin & "SoltaRex/Options.txt")
 
