@@ -69,6 +69,30 @@ Public Class RuleTests
         Assert.Equal("AP", GetInitials("approver"))
         Assert.Equal("JS", GetInitials("JSMITH"))
         Assert.Equal("", GetInitials("nobody"))
+        ' Rows before the lookup are skipped line for line as the form reads them.
+        Put("Properties.txt", "Code", "COMBINE", "N", "A,B", "Quantity", "INTEGER", "N", "Parts", "DATABASE", "N", "c", "t", "f", "f",
+            "Drawn_By", "LOOKUP", "N", "jsmith,JS", "$$END")
+        Assert.Equal("JS", GetInitials("jsmith"))
+    End Sub
+
+    <Fact>
+    Public Sub ListsDropDownAndStillUpdateAfterARefusedOk()
+        ShowForm(Sub(f)
+                     Row(Of ComboBox)(f, 3).DroppedDown = True
+                     Row(Of ComboBox)(f, 3).SelectedIndex = 1
+                     Row(Of ComboBox)(f, 3).DroppedDown = False
+                     Assert.Equal({"M6"}, Row(Of ComboBox)(f, 4).Items.Cast(Of String)())
+                     CType(f, frmProperties).tNumber.Text = ""
+                     CType(f, frmProperties).btnOK.PerformClick()
+                 End Sub,
+                 Sub(f) f.Close(),
+                 Sub(f)
+                     CType(f, frmProperties).tNumber.Text = "P1"
+                     Row(Of ComboBox)(f, 3).SelectedIndex = 0
+                     Row(Of ComboBox)(f, 4).SelectedIndex = 1
+                     CType(f, frmProperties).btnOK.PerformClick()
+                 End Sub)
+        Assert.Equal({"Bolt", "M8", "Bolt-M8"}, {GetVariable("Type"), GetVariable("Size"), GetVariable("Code")})
     End Sub
 
     <Fact>
