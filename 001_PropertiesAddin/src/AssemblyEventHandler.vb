@@ -101,6 +101,7 @@ Public Class AssemblyEventHandler
             If Not myHideForm Then
                 Dim propertyForm As New frmProperties
                 myDialog = propertyForm.ShowDialog()
+                propertyForm.Dispose()
             Else
                 myDialog = GetPartNumber()
             End If

@@ -43,13 +43,14 @@ Public Class PartEventHandler
             isNew = True
             myConfig = itemName
 
-            Dim propertyForm As New frmProperties
+            Dim propertyForm As frmProperties
             Dim myDialog As DialogResult
 
             If Not myHideForm Then
                 propertyForm = New frmProperties
 
                 myDialog = propertyForm.ShowDialog()
+                propertyForm.Dispose()
             Else
                 myDialog = GetPartNumber()
             End If

@@ -133,6 +133,7 @@ Public Class frmProperties
         ' Offset between control tops
         Dim deltaTop As Integer = Combo1.Top - tNumber.Top
 
+        Dim myInputFile As StreamReader = Nothing
         Try
             ' With no definition file the dialog closes without showing any fields.
             If Not File.Exists(myTextPath & myPropertiesFile) Then
@@ -140,7 +141,7 @@ Public Class frmProperties
                 Exit Sub
             End If
             ' Read values from Properties.txt file
-            Dim myInputFile As New StreamReader(myTextPath & myPropertiesFile, System.Text.Encoding.Default)
+            myInputFile = New StreamReader(myTextPath & myPropertiesFile, System.Text.Encoding.Default)
             Do While myInputFile.Peek <> -1
                 MyLine = myInputFile.ReadLine
 ' Blank lines and comment lines are skipped only before a definition's name line. Inside a
@@ -628,9 +629,8 @@ skipLine:
             If IsNew Then
                 If Not myNew Then tNumber.Enabled = True
                 btnBrowse.Enabled = True
-                ' Allocation runs only when Numbers.txt exists; the number itself comes from
-                ' myNumbersFile.
-                If File.Exists(myTextPath & "Numbers.txt") _
+                ' Allocation runs only when the numbers file for the document type exists.
+                If File.Exists(myTextPath & myNumbersFile) _
                  Then tNumber.Text = myPrefix & GetNextNumber(myNumbersFile)
             Else
                 tNumber.Text = GetVariable("Number")
@@ -709,6 +709,7 @@ skipLine:
                 End If
             Next
         Catch myError As Exception
+            If myInputFile IsNot Nothing Then myInputFile.Close()
             MsgBox("Error reading Properties text file. Please examine it and try again - " _
             & myError.Message)
         End Try
@@ -807,9 +808,9 @@ skipLine:
                     newNumber = Val(myText(i).Text)
                     myValue = Format(newNumber, myDecimalPlaces(i))
                 ElseIf myControlType(i) = "INTEGER" Then
-                    ' singleNumber is a Double, so a fractional entry keeps its fraction.
+                    ' A fractional entry is rounded to a whole number.
                     singleNumber = Val(myText(i).Text) ' Ensure numeric contents
-                    myValue = singleNumber
+                    myValue = Format(singleNumber, "0")
                 ElseIf myControlType(i) = "LOOKUP" Then
                     myValue = myText(i).Text
                 ElseIf myControlType(i) = "DATE" Then
@@ -1324,9 +1325,9 @@ runQuery:
                         tNumber.Text = myArray(1)
                     End If
                     If myArray(0) = "Location" Then
-                        ' Location is used as given, so it needs a trailing backslash to form the
-                        ' save path.
+                        ' The number is appended to Location to form the save path.
                         tLocation.Text = myArray(1)
+                        If Strings.Right(tLocation.Text, 1) <> "\" Then tLocation.Text &= "\"
                     End If
                     For i = 0 To nControls
                         tString = myLabel(i).Tag

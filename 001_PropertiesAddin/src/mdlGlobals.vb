@@ -217,6 +217,7 @@ Module mdlGlobals
             mySQLConnectionString = "User ID=" & mySQLUserName & ";Password=" & mySQLPwd & ";Persist Security Info=False;Integrated Security=false;database=" & mySQLDatabase & ";server=" & mySQLServer
 
         Catch ex As Exception
+            If myS IsNot Nothing Then myS.Close()
             MsgBox("Error reading Options.txt file: " & ex.ToString)
         End Try
 
@@ -796,6 +797,7 @@ OpenErr:
                             myNumber = words(1)
                         ElseIf words(0) = "Location" Then
                             myLocation = words(1)
+                            If Right(myLocation, 1) <> "\" Then myLocation &= "\"
                         Else
                             SetVariable(words(0), words(1))
                         End If
