@@ -44,6 +44,7 @@ Public Class frmSoltaRex
             Loop
             myTextFile.Close()
         Catch ex As Exception
+            MsgBox("Error reading Prefixes.txt file")
         End Try
     End Sub
 
@@ -116,6 +117,8 @@ Public Class frmSoltaRex
             Try
                 File.Delete(myTextFilePath2)
             Catch ex As Exception
+                myTextFile.Close()
+                MsgBox("Failed to release number " & lastPrefix & lastNumber & " from the number register.")
                 lastNumber = ""
                 Exit Sub
             End Try
@@ -132,6 +135,9 @@ Public Class frmSoltaRex
             myTextFile.Close()
             myRewrite.Close()
         Catch ex As Exception
+            myTextFile.Close()
+            If myRewrite IsNot Nothing Then myRewrite.Close()
+            MsgBox("Failed to release number " & lastPrefix & lastNumber & " from the number register.")
             lastNumber = ""
             Exit Sub
         End Try
@@ -140,7 +146,7 @@ Public Class frmSoltaRex
             File.Delete(myTextFilePath)
             File.Move(myTextFilePath2, myTextFilePath)
         Catch ex As Exception
-
+            MsgBox("Failed to release number " & lastPrefix & lastNumber & " from the number register.")
         End Try
 
         lastNumber = ""
