@@ -222,10 +222,10 @@ Public Class frmPropertyList
             If Not Me.cValue.Items.Contains(myString(UBound(myString))) Then Me.cValue.Items.Add(myString(UBound(myString)))
         Next
 
-        ' This fires cValue_SelectedIndexChanged while mySelectedList still holds the previous
+        ' This runs cValue_SelectedIndexChanged while mySelectedList still holds the previous
         ' property. That lets the edited text be saved under the old pair before the next line
-        ' switches it.
-        If Me.cValue.Items.Count > 0 Then Me.cValue.SelectedIndex = 0
+        ' switches it; a property without values clears the text and the selected value.
+        If Me.cValue.Items.Count > 0 Then Me.cValue.SelectedIndex = 0 Else cValue_SelectedIndexChanged(Me.cValue, EventArgs.Empty)
         Me.mySelectedList = Me.cDropList.Text
     End Sub
 

@@ -206,8 +206,8 @@ Public Class frmPropertyOptions
         Me.tRemoveProps.Text = Join(inOptions.RemoveProperties.ToArray, vbCrLf)
         Me.chkAvoidVirtual.Checked = inOptions.AvoidVirtualParts
         Me.chkAvoidCopyProperties.Checked = inOptions.AvoidCopyProperties
-        ' Setting the box raises chkNumbering_CheckedChanged, which enables grpNumbers.
-        If inOptions.UseNumbering = True Then Me.chkNumbering.Checked = True
+        ' Setting the box raises chkNumbering_CheckedChanged, which enables or disables grpNumbers.
+        Me.chkNumbering.Checked = inOptions.UseNumbering
 
         ' NumberExe takes precedence. When both paths are empty, neither radio button is changed.
         If inOptions.NumberExe <> "" Then

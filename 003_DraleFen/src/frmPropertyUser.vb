@@ -18,16 +18,16 @@ Public Class frmPropertyUser
     Public Sub PopulatePreviousLists(ByVal inList As List(Of String))
         'this method populates the data from the inList if this user config window was called twice
         Dim Inx As Integer
-        ' Each entry is "login<Tab>value", the format built when the form closes. Text is appended
-        ' to what the boxes already hold, and an entry without a tab adds a login but no value.
+        ' Each entry is "login<Tab>value", the format built when the form closes, and takes one
+        ' line in each box, empty or not. An entry without a tab adds a login but no value.
         For Inx = 0 To inList.Count - 1
             'split the input list back into the two columns based on the tab character in between them
             Dim ss() As String = Split(inList(Inx), vbTab)
             If Not ss Is Nothing Then
-                If tUserList.Text <> "" Then tUserList.Text &= vbNewLine  'add a newline before any new entry
+                If Inx > 0 Then tUserList.Text &= vbNewLine  'add a newline before any new entry
                 tUserList.Text &= ss(0)   'first column is the Windows Login
                 If UBound(ss) >= 1 Then
-                    If tPropsList.Text <> "" Then tPropsList.Text &= vbNewLine    'add a newline before any new entries
+                    If Inx > 0 Then tPropsList.Text &= vbNewLine    'add a newline before any new entries
                     tPropsList.Text &= ss(1)    'second column is the property value
                 End If
             End If

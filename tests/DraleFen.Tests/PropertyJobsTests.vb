@@ -250,7 +250,7 @@ Public Class PropertyJobsTests
     Public Sub PropertyOptionsCommandImportsOpensSavesAndStoresTheOptions()
         File.WriteAllLines(myDir & "Legacy.txt", {"' legacy options", "HideForm,1 ' comment", "PARTNUMBERPREFIX,PX", "NUMBERPROGRAM,.\SoltaRex.exe",
                                                   "RemoveProperty,Old", "RemoveProperty,Older", "WRAPSTRING,##", "DROPDOWNLENGTH,12", "MANAGECONFIGS,0"})
-        Write(myDir & "Other.xml", New clsPropertyOptions With {.PartPrefix = "OT", .UseNumbering = True, .NumberTxt = myDir & "n.txt"})
+        Write(myDir & "Other.xml", New clsPropertyOptions With {.PartPrefix = "OT", .NumberTxt = myDir & "n.txt"})
         Start(Prop("Description", 0))
         Dim appPath = mdlGlobals.myAppPath
         Run("command Property Options",
@@ -288,6 +288,7 @@ Public Class PropertyJobsTests
             Sub(f)
                 Assert.Equal("OT", CType(f, frmPropertyOptions).tPartPrefix.Text)
                 Assert.True(CType(f, frmPropertyOptions).RadioButton2.Checked)
+                Assert.False(CType(f, frmPropertyOptions).chkNumbering.Checked)
                 CType(f, frmPropertyOptions).btnSave.PerformClick()
             End Sub,
             Sub(f) PickFile(f, myDir & "Saved.xml"),
@@ -567,6 +568,29 @@ Public Class PropertyJobsTests
         Assert.Equal("dd/MM/yyyy", defs(6).DateFormat)
         Assert.Equal({"Provider=x", "SELECT [Name] FROM [Suppliers]"}, {defs(7).DBConnectionString, defs(7).DBQuery})
         Assert.Equal(8, Read(Of clsPropertyDefinitions)(myDir & "Defs.xml").Properties.Count)
+    End Sub
+    <Fact>
+    Public Sub ListAndLookupDialogsKeepEachEntryWithItsValue()
+        Start(Prop("Finish", 2, list:="Paint|Plate"), Prop("Coat", 1), Prop("Grade", 1), Prop("Author", 6, list:="jdoe" & vbTab & "|ann" & vbTab & "Ann"))
+        Run("command Property Definitions",
+            Sub(f) CType(RowOf(f, 3)(4), Button).PerformClick(),
+            Sub(f)
+                Assert.Equal({"", "Ann"}, CType(f, frmPropertyUser).tPropsList.Lines)
+                Press(f, "OK")
+            End Sub,
+            Sub(f) CType(RowOf(f, 2)(4), Button).PerformClick(),
+            Sub(f)
+                Dim l = CType(f, frmPropertyList)
+                l.chkPreviousDropList.Checked = True
+                l.cDropList.SelectedIndex = 0
+                l.tList.Text = "Red"
+                l.cDropList.SelectedIndex = 1 ' Coat has no values yet
+                Assert.Equal("", l.tList.Text)
+                l.cDropList.SelectedIndex = 0
+                Assert.Equal("Red", l.tList.Text)
+                Press(f, "Cancel")
+            End Sub,
+            Sub(f) Press(f, "Cancel"))
     End Sub
     <Fact>
     Public Sub ImportedMaterialListSetsTheMaterialOfAPart()
