@@ -54,7 +54,7 @@ Public Class frmPropertyDatabaseLink
             drLink.Close() 'all done with the data reader
 
         Catch ex As Exception
-            'catch silently, probably bad sql?
+            MsgBox("Error running the query:" & vbNewLine & ex.Message)
         End Try
         cn.Close()
         'end test connection string and query

@@ -42,17 +42,18 @@ Public Class frmPropertyOptions
         End If
 
         ' The definitions file must deserialize before anything else is accepted. The globals
-        ' change only after a successful parse.
+        ' change only after a successful parse and the checks below.
+        Dim myDefs As New clsPropertyDefinitions
         Try
-            Dim myDefs As New clsPropertyDefinitions
             Dim myDefSer As System.Xml.Serialization.XmlSerializer
             Dim myStream As StreamReader
             myDefSer = New System.Xml.Serialization.XmlSerializer(GetType(clsPropertyDefinitions))
             myStream = New StreamReader(Me.tFile.Text)
-            myDefs = myDefSer.Deserialize(myStream)
-            myStream.Close()
-            mdlProperties.myPropertyDefinitionsFile = Me.tFile.Text
-            mdlProperties.myPropertyDefs = myDefs
+            Try
+                myDefs = myDefSer.Deserialize(myStream)
+            Finally
+                myStream.Close()
+            End Try
         Catch ex As Exception
             MsgBox("Unable to read the Property Definitions File.")
             e.Cancel = True
@@ -88,6 +89,8 @@ Public Class frmPropertyOptions
         ' From here the in-memory options are updated before the file write. If the user then
         ' declines the overwrite, the dialog still closes with these values applied, but nothing
         ' is written to disk or the registry.
+        mdlProperties.myPropertyDefinitionsFile = Me.tFile.Text
+        mdlProperties.myPropertyDefs = myDefs
         mdlProperties.myPropertyOptions.EnableProperties = Me.chkEnableAddin.Checked
         mdlProperties.myPropertyOptions.ManageConfigs = Me.chkManageConfigs.Checked
         ' Ignore Configs is a session flag kept outside the options object. It is never written to
@@ -269,8 +272,11 @@ Public Class frmPropertyOptions
             Dim myStream As StreamReader
             mySer = New System.Xml.Serialization.XmlSerializer(GetType(clsPropertyOptions))
             myStream = New StreamReader(myOptionsFile)
-            myOptions = mySer.Deserialize(myStream)
-            myStream.Close()
+            Try
+                myOptions = mySer.Deserialize(myStream)
+            Finally
+                myStream.Close()
+            End Try
             Me.Populate(myOptions)
             Me.tOptionsFile.Text = myOptionsFile
         Catch ex As Exception
@@ -535,6 +541,7 @@ nxtmember:
                 ";server=" & SQLServer
             Me.Populate(props)
         Catch ex As Exception
+            If Not sr Is Nothing Then sr.Close()
             MsgBox("Error reading Options.txt file: " & ex.ToString)
             Exit Sub
         End Try

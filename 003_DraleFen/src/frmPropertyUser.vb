@@ -42,7 +42,7 @@ Public Class frmPropertyUser
         Dim Inx As Integer
         Dim userlist() As String = Split(tUserList.Text, vbNewLine)
         Dim propslist() As String = Split(tPropsList.Text, vbNewLine)
-        If userlist Is Nothing Or propslist Is Nothing Then
+        If tUserList.Text = "" And tPropsList.Text = "" Then
             MsgBox("One of the lists is empty.")
             e.Cancel = True
             Exit Sub
