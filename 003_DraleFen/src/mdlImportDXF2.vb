@@ -82,9 +82,9 @@ Module mdlImportDXF2
                 ' three triangulated points is added as its own triangle surface. A triangle that
                 ' fails is passed over without notice.
                 If Not success Then
-                    myCoords.Clear()
                     Dim triPt As clsSketch3d = Faces3D(i).Triangulate
                     For j = 0 To triPt.NumPoints - 2 Step 3
+                        myCoords.Clear()
                         myCoords.Add(triPt.Points(j).x / 1000)
                         myCoords.Add(triPt.Points(j).y / 1000)
                         myCoords.Add(triPt.Points(j).z / 1000)
@@ -102,7 +102,9 @@ Module mdlImportDXF2
             myBody.CreateBodyFromSurfaces()
             Dim bodyArr
             Dim myFeature As Feature
-            ' Stitching can give several bodies, and each one becomes its own feature.
+            ' Stitching can give several bodies: the new body itself and each excess one become
+            ' their own features.
+            myFeature = myPart.CreateFeatureFromBody3(myBody, False, swCreateFeatureBodyOpts_e.swCreateFeatureBodySimplify)
             bodyArr = myBody.GetExcessBodyArray
             If Not bodyArr Is Nothing Then
                 For i = 0 To UBound(bodyArr)
@@ -458,8 +460,7 @@ addFace:
                     myLineType = myLine
                     If myReader.EndOfStream Then Exit Do
                     myLine = myReader.ReadLine
-                    ' Compared untrimmed, so the code line must read exactly " 10".
-                    Do Until myLine = " 10"
+                    Do Until Trim(myLine) = "10"
                         If myReader.EndOfStream Then GoTo badExit
                         myLine = myReader.ReadLine
                     Loop
@@ -482,15 +483,17 @@ addFace:
                         myVert.Add(myPt)
                         If myReader.EndOfStream Then Exit Do
                         myLine = myReader.ReadLine
-                        ' Also untrimmed: only a line of exactly "  70" ends the corner list.
-                        If myLine = "  70" Then Exit Do
+                        ' The edge flags (70), or the next entity (0) where they are left out, end
+                        ' the corner list.
+                        If Trim(myLine) = "70" Or Trim(myLine) = "0" Then Exit Do
                         If myReader.EndOfStream Then Exit Do
 
                     Loop
                     Faces3D.Add(New clsSketch3d)
-                    ' The last corner read is left out of the face. With four corners, the face
-                    ' gets three points.
-                    For i = 0 To myVert.Count - 2
+                    ' A last corner that repeats the first or the third, as in a triangle, is left
+                    ' out of the face. Four distinct corners all go in.
+                    If myVert.Count = 4 AndAlso (myVert(3) = myVert(0) Or myVert(3) = myVert(2)) Then myVert.RemoveAt(3)
+                    For i = 0 To myVert.Count - 1
                         Faces3D(Faces3D.Count - 1).AddPoint(New clsPoint3d(myVert(i).x, myVert(i).z, -myVert(i).y))
                     Next
 

@@ -339,13 +339,15 @@ public class Body2
     {
         var p = V.Arr(PointArray);
         if (p == null || p.Length < 9) return false;
-        Faces.Add(Face2.Planar(p));
+        var f = Face2.Planar(p);
+        if (Enumerable.Range(0, p.Length / 3).Any(i => Math.Abs(V.Dot(V.Sub(V.P(p, 3 * i), V.P(p, 0)), V.P(f.Surface.P, 3))) > 1e-8)) return false; // points off one plane
+        Faces.Add(f);
         return true;
     }
 
     public Body2 CreateBodyFromSurfaces() => this;
-    /// <summary>Stitching is not modelled: the surfaces made come back as one body.</summary>
-    public object GetExcessBodyArray() => Faces.Count == 0 ? null : new object[] { this };
+    /// <summary>Stitching is not modelled: the surfaces made stay this one body, with no excess bodies.</summary>
+    public object GetExcessBodyArray() => null;
 }
 
 public class Modeler { }

@@ -83,16 +83,20 @@ Public Class GeometryJobsTests
     File.WriteAllText(dxf, String.Join(vbCrLf, ("0|SECTION|2|TABLES|0|TABLE|2|LAYER|70|1|0|LAYER|2|Wires|70|0|62|1|6|CONTINUOUS|0|ENDTAB|0|ENDSEC|" &
       "0|SECTION|2|ENTITIES|0|POINT|8|0|10|1|20|2|30|3|0|LINE|8|Wires|10|0|20|0|30|0|11|10|21|0|31|0|" &
       "0|LWPOLYLINE|8|0|90|4|70|1|10|0|20|0|10|20|20|0|10|20|20|10|10|0|20|10|" &
-      "0|3DFACE|8|0| 10|0| 20|0| 30|5| 11|10| 21|0| 31|5| 12|0| 22|10| 32|5| 13|0| 23|0| 33|5|  70|1|0|ENDSEC|0|EOF").Split("|"c)))
+      "0|3DFACE|8|0|10|0|20|0|30|0|11|10|21|0|31|0|12|10|22|10|32|0|13|0|23|10|33|0| 70|0|" & ' codes unpadded, four corners
+      "0|3DFACE|8|0| 10|0| 20|0| 30|0| 11|10| 21|0| 31|0| 12|10| 22|10| 32|10| 13|0| 23|10| 33|0|" & ' off one plane, no flags
+      "0|3DFACE|8|0| 10|0| 20|0| 30|5| 11|10| 21|0| 31|5| 12|0| 22|10| 32|5| 13|0| 23|0| 33|5|  70|1|0|ENDSEC|0|EOF").Split("|"c))) ' a triangle, closed again
     File.WriteAllText(Path.Combine(myTmp, "Part.prtdot"), "") ' no part active: a new one from the template
     myApp.SetUserPreferenceStringValue(swUserPreferenceStringValue_e.swDefaultTemplatePart, Path.Combine(myTmp, "Part.prtdot"))
     Run(dxf, "command Import 3D DXF")
     Dim doc = myApp.ActiveDoc
-    Assert.Equal({0.0002, 0.00005}, doc.Bodies.SelectMany(Function(b) b.Faces).Select(Function(f) Math.Round(f.GetArea(), 9)))
+    ' one body, as one feature: the square whole, the face off one plane as two triangles
+    Assert.Equal({0.0002, 0.0001, 0.00005, 0.000086603, 0.00005}, doc.Bodies.Single().Faces.Select(Function(f) Math.Round(f.GetArea(), 9)))
+    Assert.Single(doc.Features, Function(f) f.Type = "BaseBody")
     Dim last = doc.Features.OfType(Of Sketch).Last()
     Assert.Equal({0.001, 0.003, -0.002}, {last.Points(0).X, last.Points(0).Y, last.Points(0).Z})
     Assert.Equal(0.01, last.Segments.Single().GetLength(), 9)
-    Assert.Equal(3, doc.Features.OfType(Of Sketch).Count())
+    Assert.Equal(5, doc.Features.OfType(Of Sketch).Count())
     Dim lines = CType(GetType(clsSketch3d).Assembly.GetType("DraleFen.mdlImportDXF2").GetField("DXFLines3d", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), List(Of clsDXFLine))
     Assert.Equal(Drawing.Color.White.ToArgb(), lines.Single().Color.ToArgb())
   End Sub
