@@ -224,10 +224,10 @@ Module mdlImportDXF2
                             Exit Do
                         ElseIf myCode = "102" Then
                             ' A 102 group is skipped through its closing brace line.
-                            Do Until myLine = "}"
+                            Do
                                 If myReader.EndOfStream Then GoTo badExit
                                 myLine = myReader.ReadLine
-                            Loop
+                            Loop Until myLine = "}"
                         Else
                             myValue = Trim(myReader.ReadLine)
                         End If
@@ -315,6 +315,8 @@ layerExit:
                         myLine = myReader.ReadLine
                         myColor = CInt(myLine)
                         If myColor = 0 Then myColor = 255
+                        ' The line's own colour replaces its layer's, except 256 (by layer).
+                        If myColor <> 256 Then myCurLine.Color = Drawing.Color.FromArgb(DXFColorToRGB(myColor))
                     End If
 
                     Do Until Trim(myLine) = "10"
@@ -502,6 +504,7 @@ addFace:
         Catch ex As Exception
             ' A failure while reading entities returns False, and nothing is imported.
             MsgBox(ex.ToString)
+            myReader.Close()
             Return False
         End Try
 
@@ -563,9 +566,10 @@ badExit:
                 Do Until myReader.EndOfStream
                     Dim myLine As String = myReader.ReadLine
                     Dim myValues() As String
-                    ' Each line holds "index,r,g,b". Lines with any other field count are skipped.
+                    ' Each line holds "index,r,g,b". Lines with any other field count, or with a
+                    ' field that is not a number, are skipped.
                     myValues = Split(myLine, ",")
-                    If UBound(myValues) = 3 Then
+                    If UBound(myValues) = 3 AndAlso Array.TrueForAll(myValues, Function(v) IsNumeric(v)) Then
                         DXFColors.Add(New DXFColor(CInt(myValues(0)), CInt(myValues(1)), CInt(myValues(2)), CInt(myValues(3))))
                     End If
                 Loop
