@@ -45,9 +45,11 @@ Public Module mdlExportDXF
 
             Else
 
-                ProcessBodies()
+                If ProcessBodies() Then
 
-                swApp.SendMsgToUser2("Export Complete.", swMessageBoxIcon_e.swMbStop, swMessageBoxBtn_e.swMbOk)
+                    swApp.SendMsgToUser2("Export Complete.", swMessageBoxIcon_e.swMbStop, swMessageBoxBtn_e.swMbOk)
+
+                End If
 
             End If
 
@@ -144,17 +146,18 @@ Public Module mdlExportDXF
             For i = 0 To UBound(mySegments)
 
                 mySS = mySegments(i)
-                ' Every segment is treated as a line, so a segment of any other kind fails this
-                ' cast.
+                ' Only lines are written. Arcs, splines and other segments are passed over.
+                If mySS.GetType <> swSketchSegments_e.swSketchLINE Then Continue For
                 myLine = mySS
 
                 mySP = myLine.GetStartPoint2
 
-                ' API lengths are in metres and are multiplied by 1000. With the axis remap, a
-                ' point at (0.01, 0.02, 0.03) becomes (10, -30, 20).
-                sa1(0) = mySP.X * 1000
-                sa1(1) = -mySP.Z * 1000
-                sa1(2) = mySP.Y * 1000
+                ' A 2D sketch's point is first taken into model space in metres. API lengths are
+                ' then multiplied by 1000. With the axis remap, a model point at (0.01, 0.02, 0.03)
+                ' becomes (10, -30, 20).
+                sa1(0) = mySP.X
+                sa1(1) = mySP.Y
+                sa1(2) = mySP.Z
 
                 myStartVar = sa1
 
@@ -168,11 +171,13 @@ Public Module mdlExportDXF
 
                 End If
 
+                myStartVar = New Double() {myStartVar(0) * 1000, -myStartVar(2) * 1000, myStartVar(1) * 1000}
+
                 mySP = myLine.GetEndPoint2
 
-                sa2(0) = mySP.X * 1000
-                sa2(1) = -mySP.Z * 1000
-                sa2(2) = mySP.Y * 1000
+                sa2(0) = mySP.X
+                sa2(1) = mySP.Y
+                sa2(2) = mySP.Z
 
                 myEndVar = sa2
 
@@ -185,6 +190,8 @@ Public Module mdlExportDXF
                     myEndVar = myMP.ArrayData
 
                 End If
+
+                myEndVar = New Double() {myEndVar(0) * 1000, -myEndVar(2) * 1000, myEndVar(1) * 1000}
 
                 ' 2 is written as the colour number under group code 62.
                 OutputLine(SW, myStartVar, myEndVar, 2)
@@ -255,7 +262,7 @@ Public Module mdlExportDXF
 
     ''' <summary>
     ''' Writes one face as a single 3DFACE. Its corners are the start vertices of its edges, taken
-    ''' in edge-list order with no closing point.
+    ''' in edge-list order. A triangle gets its first corner again as the fourth.
     ''' </summary>
     Private Sub ProcessFace(ByVal myFace As Face2)
 
@@ -326,6 +333,9 @@ Public Module mdlExportDXF
             myEdge = myVertices(i)
             myVertex = myEdge.GetStartVertex
 
+            ' A closed edge, such as a full circle, has no start vertex and gives no corner.
+            If myVertex Is Nothing Then Continue For
+
             myPoint = New clsPoint3d
 
             myPts = myVertex.GetPoint
@@ -338,7 +348,10 @@ Public Module mdlExportDXF
 
         Next
 
-        OutputFace(SW, myPoints)
+        If myPoints.Count = 3 Then myPoints.Add(myPoints(0))
+
+        ' A face without corners, such as a cap bounded by a circle, leaves the drawing empty.
+        If myPoints.Count > 0 Then OutputFace(SW, myPoints)
 
         SR = New StreamReader(myAppPath & "DXFTail.txt")
 
@@ -390,8 +403,8 @@ Public Module mdlExportDXF
 
     End Sub
     ''' <summary>
-    ''' Writes each planar face of one body as a 3DFACE. The first corner is repeated at the end to
-    ''' close the outline.
+    ''' Writes each planar face of one body as a 3DFACE. A triangle's first corner is repeated at
+    ''' the end to close the outline.
     ''' </summary>
     Private Sub ProcessBody(ByVal myBody As Body2)
 
@@ -482,6 +495,9 @@ Public Module mdlExportDXF
                 myEdge = myVertices(i)
                 myVertex = myEdge.GetStartVertex
 
+                ' A closed edge, such as a full circle, has no start vertex and gives no corner.
+                If myVertex Is Nothing Then Continue For
+
                 myPoint = New clsPoint3d
 
                 myPts = myVertex.GetPoint
@@ -494,19 +510,25 @@ Public Module mdlExportDXF
 
             Next
 
-            'The points must be closed for the blue plugin to work. 
-            myEdge = myVertices(0)
-            myVertex = myEdge.GetStartVertex
+            ' A face without corners, such as a cap bounded by a circle, is not written.
+            If myPoints.Count = 0 Then Continue For
 
-            myPoint = New clsPoint3d
+            'The points must be closed for the blue plugin to work. A 3DFACE holds four corners,
+            ' so only a triangle gets its first corner again.
+            If myPoints.Count = 3 Then
+                myEdge = myVertices(0)
+                myVertex = myEdge.GetStartVertex
 
-            myPts = myVertex.GetPoint
+                myPoint = New clsPoint3d
 
-            myPoint.x = myPts(0) * 1000
-            myPoint.y = -myPts(2) * 1000
-            myPoint.z = myPts(1) * 1000
+                myPts = myVertex.GetPoint
 
-            myPoints.Add(myPoint)
+                myPoint.x = myPts(0) * 1000
+                myPoint.y = -myPts(2) * 1000
+                myPoint.z = myPts(1) * 1000
+
+                myPoints.Add(myPoint)
+            End If
 
             OutputFace(SW, myPoints)
 
@@ -662,9 +684,9 @@ Public Module mdlExportDXF
 
     ''' <summary>
     ''' Writes every solid body of the part into one file. Each tessellated triangle becomes its own
-    ''' 3DFACE.
+    ''' 3DFACE. Returns False when the save dialog is cancelled and no file is written.
     ''' </summary>
-    Private Sub ProcessBodies()
+    Private Function ProcessBodies() As Boolean
 
         Dim mySFD As New SaveFileDialog
         Dim myDR As DialogResult
@@ -707,7 +729,7 @@ Public Module mdlExportDXF
         myDR = mySFD.ShowDialog
 
         If myDR <> DialogResult.OK Then
-            Return
+            Return False
         End If
 
         myFile = mySFD.FileName
@@ -822,7 +844,9 @@ Public Module mdlExportDXF
 
         SW.Close()
 
-    End Sub
+        Return True
+
+    End Function
 
 
 End Module
