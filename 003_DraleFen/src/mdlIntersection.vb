@@ -72,8 +72,8 @@ Module mdlIntersection
         Loop
 
         'Only do something if valid sketch exists!
-        If k <= 1 Then
-            ' Reached when k is 1 or less, that is, when no more than two usable segments remain.
+        If k < 1 Then
+            ' Reached when k is 0 or less, that is, when fewer than two usable segments remain.
             MsgBox("There are not enough valid segments in this sketch - you can only use lines and arcs which are not construction geometry.")
             Exit Sub
         End If

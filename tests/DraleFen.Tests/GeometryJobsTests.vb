@@ -112,6 +112,16 @@ Public Class GeometryJobsTests
     Assert.StartsWith("TYPE", File.ReadAllText(Path.Combine(myTmp, name))) ' the document's own file is left alone
   End Sub
 
+  <Fact> Public Sub ExportIntersectionPointsOfTwoLinesMeetingAtACorner()
+    File.WriteAllText(Path.Combine(myTmp, "bend.SLDPRT"), "TYPE" & vbTab & "1")
+    myRunner.Run("open " & Path.Combine(myTmp, "bend.SLDPRT"))
+    myApp.ActiveDoc.Insert3DSketch2(True)
+    myApp.ActiveDoc.SketchManager.CreateLine(0, 0, 0, 0.1, 0, 0)
+    myApp.ActiveDoc.SketchManager.CreateLine(0.1, 0, 0, 0.1, 0.05, 0)
+    UiSteps.Play(Sub() myRunner.Run("command Export Intersection Points"), Sub(f) f.Close()) ' closes a refusal's message, if any
+    Assert.Equal({"0 0 0", "100 0 0", "100 50 0"}, File.ReadAllLines(Path.Combine(myTmp, "bend.txt")).Select(Function(l) l.Replace(vbTab, " ")))
+  End Sub
+
   ''' <summary>A tube: a cylinder along z to (0, 0, 0.1), then a quarter torus bending towards x.</summary>
   Private Function Tube() As ModelDoc2
     myRunner.Run("new part")
