@@ -52,8 +52,8 @@ Module mdlSolidWorks
             myVertex = myEdge.GetEndVertex    'get end vertex
             tPt2 = myVertex.GetPoint
         Else
-            ' Any selection that is not an edge is taken as a sketch segment.
-            SketchSegment = selMgr.GetSelectedObject6(i, -1)
+            ' Any other selection is taken as a sketch segment; one that is not gives Nothing.
+            SketchSegment = TryCast(selMgr.GetSelectedObject6(i, -1), SketchSegment)
             If SketchSegment Is Nothing Then Exit Function
             SketchPoint = CObj(SketchSegment).GetStartPoint2
             SketchPoint2 = CObj(SketchSegment).GetEndPoint2

@@ -122,6 +122,12 @@ Public Class GeometryJobsTests
     Assert.Equal({"0 0 0", "100 0 0", "100 50 0"}, File.ReadAllLines(Path.Combine(myTmp, "bend.txt")).Select(Function(l) l.Replace(vbTab, " ")))
   End Sub
 
+  <Fact> Public Sub ALineFromASelectedFaceIsNothing()
+    Tube()
+    myRunner.Run("select face 1")
+    Assert.Null(GetLineFromSelection(1, False))
+  End Sub
+
   ''' <summary>A tube: a cylinder along z to (0, 0, 0.1), then a quarter torus bending towards x.</summary>
   Private Function Tube() As ModelDoc2
     myRunner.Run("new part")
