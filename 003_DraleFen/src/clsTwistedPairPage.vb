@@ -110,7 +110,7 @@ Public Class clsTwistedPairPage
         myHideCableBox = myGroup1.AddControl(myTPHideCableID, options1, "Hide Cable", 0, options2, "Hide the selected cable and exclude from BOM.")
 
         If Not myHideCableBox Is Nothing Then
-            myHideCableBox.Checked = nextTPOffset
+            myHideCableBox.Checked = myHideCable
         End If
 
         '"Second dialog" - Sizing settings

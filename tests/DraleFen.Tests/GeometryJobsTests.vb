@@ -15,7 +15,7 @@ Public Class GeometryJobsTests
 
   Public Sub Dispose() Implements IDisposable.Dispose
     myRunner.Disconnect()
-    myEnableSweep = False : myEnableTP = False : myEnablePipe = False : myEnableImportExportDXF = False
+    myEnableSweep = False : myEnableTP = False : myEnablePipe = False : myEnableImportExportDXF = False : nextTPOffset = False
     DialogFolder(Path.GetTempPath())
     Directory.Delete(myTmp, True)
   End Sub
@@ -187,6 +187,9 @@ Public Class GeometryJobsTests
     Assert.Equal(0.004, Math.Sqrt((ctr(0) - 0.2) ^ 2 + (ctr(1) - 0.1) ^ 2 + (ctr(2) - 0.02) ^ 2), 9)
     ' the helix (main 0.1 m, two turns round a 8 mm cable) and the start and end pieces (0.02 m each), in mm
     Assert.Equal(1000 * (Math.Sqrt(0.01 + (Math.PI * 0.008 * 2) ^ 2) + 0.04), CDbl(part.Extension("").Items.Single(Function(p) p.Name = "Length").Value), 6)
+    ' the next pair starts offset, with the cable shown
+    myRunner.Run("command Create Twisted Pair")
+    Assert.Equal({True, False}, myApp.Page.Controls.OfType(Of PropertyManagerPageCheckbox).Select(Function(c) c.Checked))
   End Sub
 
   <Fact> Public Sub Export3DDXFOfAPartWithoutBodiesWritesAnEmptyDrawing()
