@@ -377,7 +377,7 @@ Public Class clsArc3d
     Public Overloads Function Intersect(l1 As clsLine3d) As clsPoint3d
         Dim r As clsPoint3d
 
-        r = Intersect(l1, False).Point3d(0)
+        r = Intersect(l1, False)?.Point3d(0)
         If r Is Nothing Then
             Return Nothing
         ElseIf Not PointLiesOnArc(r) Then
@@ -393,8 +393,8 @@ Public Class clsArc3d
         Dim p2 As clsPoint3d
 
         Dim p1 As clsPoint3d = StartPoint()
-        ' A horizontal start tangent never reaches height h.
-        If StartAngle() = 0 Or p1.y <= h Then
+        ' A horizontal start tangent (angle 0 or ±π) never reaches height h.
+        If IsSameDbl(Math.Tan(StartAngle()), 0, 0) Or p1.y <= h Then
             Return Nothing
         End If
         ' Goes back along the start tangent to height h. For example, start (0, 10), h = 0 and
@@ -649,12 +649,13 @@ Public Class clsArc3d
         xAxis = c - e
         xAxis.Normalise()
         yAxis = xAxis.Cross(zAxis)
-        ' Picks the y-axis side that holds the old start point.
-        If yAxis.Dot(s - c) < 0 Then
+        ' Picks the y-axis side that makes the frame right-handed about the flipped normal.
+        If xAxis.Cross(yAxis).Dot(zAxis) < 0 Then
             yAxis.Scale(-1)
         End If
         yAxis.Normalise()
         myPlane = New clsPlane(c, xAxis, yAxis, zAxis)
+        Centre = New clsPoint3d(0, 0, 0)
         myAngle1 = pi
         myAngle2 = pi / 2
         Dim p1 As clsPoint3d = myPlane.ConvertBack(s)

@@ -140,7 +140,7 @@ Public Class clsCircle3d
             Return Nothing
         Else
             d1 = New clsLine3d(Centre.Copy, c1.Centre.Copy)
-            theta = Math.Acos((c1.Radius * c1.Radius + d1.Length * d1.Length - Radius * Radius) / (2 * c1.Radius * d1.Length))
+            theta = Math.Acos((Radius * Radius + d1.Length * d1.Length - c1.Radius * c1.Radius) / (2 * Radius * d1.Length))
             ' The two signs of theta pick the mirror-image sides of the centre line.
             If Not firstSolution Then
                 theta = -theta
