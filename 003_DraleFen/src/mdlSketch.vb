@@ -393,6 +393,8 @@ myRemember:
             DoubleIntConv.Unpack(myData(5), myClosedU, myClosedV)
 
             myIsosCurves.Clear()
+            myIsos2DPts.Clear()
+            myLastIso = False
             ' When either U half equals 13701, the centre path is followed along one fixed
             ' direction. Otherwise the four boundary curves below are measured to choose the
             ' direction.
@@ -573,13 +575,13 @@ myRemember:
                 ' V-boundary length could be measured. The path length is then the length of the
                 ' U-boundary curves, which run along that range.
                 If myMaxRadU > myMinRadU Or IsSameDbl(myMaxLenU, 0, 0) Then
-                    myUorVStart = myData(2)
-                    myUorVEnd = myData(3)
+                    myUorVStart = myData3(2)
+                    myUorVEnd = myData3(3)
                     myLastIsoV = True
                     myApproxLength = myMinLenU
                 Else
-                    myUorVStart = myData(0)
-                    myUorVEnd = myData(1)
+                    myUorVStart = myData3(0)
+                    myUorVEnd = myData3(1)
                     myLastIsoV = False
                     myApproxLength = myMaxLenU
                 End If
@@ -1026,9 +1028,9 @@ myRemember:
                 mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
                 myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                 If UBound(myData2) >= 8 Then myMinRadV = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
-                myEnd1 = mySWSurf.Evaluate(myData3(2), myData3(0), 0, 0)
+                myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(2), 0, 0)
                 myEnd1 = myCurve.GetClosestPointOn(myEnd1(0), myEnd1(1), myEnd1(2))
-                myEnd2 = mySWSurf.Evaluate(myData3(2), myData3(1), 0, 0)
+                myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(2), 0, 0)
                 myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                 myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
                 mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
@@ -1042,9 +1044,9 @@ myRemember:
                 mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
                 myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                 If UBound(myData2) >= 8 Then myMaxRadV = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
-                myEnd1 = mySWSurf.Evaluate(myData3(3), myData3(0), 0, 0)
+                myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(3), 0, 0)
                 myEnd1 = myCurve.GetClosestPointOn(myEnd1(0), myEnd1(1), myEnd1(2))
-                myEnd2 = mySWSurf.Evaluate(myData3(3), myData3(1), 0, 0)
+                myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(3), 0, 0)
                 myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                 myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
                 mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
