@@ -15,7 +15,7 @@ Public Class GeometryJobsTests
 
   Public Sub Dispose() Implements IDisposable.Dispose
     myRunner.Disconnect()
-    myEnableSweep = False : myEnableTP = False : myEnablePipe = False : myEnableImportExportDXF = False
+    myEnableSweep = False : myEnableTP = False : myEnablePipe = False : myEnableImportExportDXF = False : nextTPOffset = False
     DialogFolder(Path.GetTempPath())
     Directory.Delete(myTmp, True)
   End Sub
@@ -116,6 +116,22 @@ Public Class GeometryJobsTests
     Assert.StartsWith("TYPE", File.ReadAllText(Path.Combine(myTmp, name))) ' the document's own file is left alone
   End Sub
 
+  <Fact> Public Sub ExportIntersectionPointsOfTwoLinesMeetingAtACorner()
+    File.WriteAllText(Path.Combine(myTmp, "bend.SLDPRT"), "TYPE" & vbTab & "1")
+    myRunner.Run("open " & Path.Combine(myTmp, "bend.SLDPRT"))
+    myApp.ActiveDoc.Insert3DSketch2(True)
+    myApp.ActiveDoc.SketchManager.CreateLine(0, 0, 0, 0.1, 0, 0)
+    myApp.ActiveDoc.SketchManager.CreateLine(0.1, 0, 0, 0.1, 0.05, 0)
+    UiSteps.Play(Sub() myRunner.Run("command Export Intersection Points"), Sub(f) f.Close()) ' closes a refusal's message, if any
+    Assert.Equal({"0 0 0", "100 0 0", "100 50 0"}, File.ReadAllLines(Path.Combine(myTmp, "bend.txt")).Select(Function(l) l.Replace(vbTab, " ")))
+  End Sub
+
+  <Fact> Public Sub ALineFromASelectedFaceIsNothing()
+    Tube()
+    myRunner.Run("select face 1")
+    Assert.Null(GetLineFromSelection(1, False))
+  End Sub
+
   ''' <summary>A tube: a cylinder along z to (0, 0, 0.1), then a quarter torus bending towards x.</summary>
   Private Function Tube() As ModelDoc2
     myRunner.Run("new part")
@@ -175,6 +191,9 @@ Public Class GeometryJobsTests
     Assert.Equal(0.004, Math.Sqrt((ctr(0) - 0.2) ^ 2 + (ctr(1) - 0.1) ^ 2 + (ctr(2) - 0.02) ^ 2), 9)
     ' the helix (main 0.1 m, two turns round a 8 mm cable) and the start and end pieces (0.02 m each), in mm
     Assert.Equal(1000 * (Math.Sqrt(0.01 + (Math.PI * 0.008 * 2) ^ 2) + 0.04), CDbl(part.Extension("").Items.Single(Function(p) p.Name = "Length").Value), 6)
+    ' the next pair starts offset, with the cable shown
+    myRunner.Run("command Create Twisted Pair")
+    Assert.Equal({True, False}, myApp.Page.Controls.OfType(Of PropertyManagerPageCheckbox).Select(Function(c) c.Checked))
   End Sub
 
   <Fact> Public Sub Export3DDXFOfAPartWithoutBodiesWritesAnEmptyDrawing()
