@@ -403,7 +403,9 @@ Public Class frmProperties
             For i = 0 To myProperties.Count - 1
 
                 If myProperties(i).PropertyType = 0 Or myProperties(i).PropertyType = 3 Or myProperties(i).PropertyType = 4 Then
-                    myText(i).Text = GetVariable(myCustPropMgr, myProperties(i).Name)
+                    ' A blank stored value keeps what the generator filled in above.
+                    myVar = GetVariable(myCustPropMgr, myProperties(i).Name)
+                    If myVar <> "" Then myText(i).Text = myVar
                     myText(i).TabIndex = i
                 ElseIf myProperties(i).PropertyType = 6 Or myProperties(i).PropertyType = 5 Then
                     myVar = GetVariable(myCustPropMgr, myProperties(i).Name)
@@ -1009,10 +1011,12 @@ Public Class frmProperties
                         ' row. Number and Location lines also reach this loop and are kept as
                         ' extra properties unless a property bears that name.
                         If myValue = myItems(0) Then
-                            If myText(i).Visible And Not myText(i).ReadOnly Then
-                                myText(i).Text = myItems(1)
-                            ElseIf myCombo(i).Visible Then
+                            ' A list row is told by its type: run from Populate, before the form is
+                            ' shown, the generator finds no row Visible.
+                            If myProperties(i).PropertyType = 1 Or myProperties(i).PropertyType = 2 Or myProperties(i).PropertyType = 7 Then
                                 myCombo(i).Text = myItems(1)
+                            ElseIf Not myText(i).ReadOnly Then
+                                myText(i).Text = myItems(1)
                             End If
                             GoTo BreakThrough
                         End If

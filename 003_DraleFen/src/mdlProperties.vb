@@ -367,7 +367,8 @@ Module mdlProperties
 
         myFilename = myNumber
 
-        ' Name the part
+        ' Name the part; the folder from the document or the generator gets its "\" here too.
+        If Right(myLocation, 1) <> "\" Then myLocation = myLocation & "\"
         If Not isVirtual Then
             If Not isVirtualSave Then
                 If Part.GetType = swDocumentTypes_e.swDocPART Then myExt = ".SLDPRT"

@@ -585,8 +585,8 @@ Public Class PropertyJobsTests
             End Sub)
         Assert.Equal({"solidworks materials", "S275"}, {myApp.ActiveDoc.MaterialDatabase, myApp.ActiveDoc.Material})
     End Sub
-    <Fact>
-    Public Sub HideFormSaveAsTakesTheNumberFromTheNumberProgram()
+    ''' <summary>Numbering by a copy of SoltaRex, whose one prefix AB has reached 0041.</summary>
+    Private Sub UseNumberProgram()
         Dim num = myDir & "num/"
         Directory.CreateDirectory(num & "reg")
         For Each f In Directory.GetFiles(Path.GetFullPath(GetType(clsDraleFenAddin).Assembly.Location & "/../../../../../../002_SoltaRex/src/bin/Debug/net48"))
@@ -595,14 +595,42 @@ Public Class PropertyJobsTests
         File.WriteAllLines(num & "Options.txt", {"TextFileFolder," & num & "reg"})
         File.WriteAllLines(num & "reg/Prefixes.txt", {"AB"})
         File.WriteAllLines(num & "reg/AB Numbers.txt", {"0041"})
-        myOptions.HideForm = True : myOptions.UseNumbering = True : myOptions.NumberExe = num & "SoltaRex.exe"
+        myOptions.UseNumbering = True : myOptions.NumberExe = num & "SoltaRex.exe"
+    End Sub
+
+    Private Shared Sub PressOkInNumberProgram()
+        Process.Start("xdotool", "search --sync --name ""CALDAVIO Number"" key --window %1 Return")
+    End Sub
+
+    <Fact>
+    Public Sub HideFormSaveAsTakesTheNumberFromTheNumberProgram()
+        UseNumberProgram()
+        myOptions.HideForm = True
         Start(Prop("Description", 0))
         myHost.Run("new part")
         myApp.ActiveDoc.Extension.CustomPropertyManager("").Add2("Number", 30, "AB0042")
-        Process.Start("xdotool", "search --sync --name ""CALDAVIO Number"" key --window %1 Return")
+        PressOkInNumberProgram()
         Run("saveas " & myDir & "typed.sldprt", Sub(f) Press(f, "OK"))
         Assert.Equal(Full(myDir & "AB0042.SLDPRT"), Full(myApp.ActiveDoc.GetPathName()))
         Assert.Equal(New Dictionary(Of String, String) From {{"Number", "AB0042"}, {"Prefix", "AB"}}, Props(myApp.ActiveDoc))
-        Assert.Equal({"Number,AB0042", "SWMaterial,", "MaterialLib,", "SWWeight,0", "PartType,1"}, File.ReadAllLines(num & "Input.txt"))
+        Assert.Equal({"Number,AB0042", "SWMaterial,", "MaterialLib,", "SWWeight,0", "PartType,1"}, File.ReadAllLines(myDir & "num/Input.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub NumberProgramRunAtOnceFillsRowsAndASavedPartStaysInItsFolder()
+        UseNumberProgram()
+        Start(Prop("Prefix", 0))
+        myHost.Run("new part")
+        myApp.ActiveDoc.Extension.CustomPropertyManager("").Add2("Number", 30, "AB0042")
+        PressOkInNumberProgram()
+        Run("saveas " & myDir & "typed.sldprt", AddressOf Ok)
+        Assert.Equal(New Dictionary(Of String, String) From {{"Number", "AB0042"}, {"Prefix", "AB"}}, Props(myApp.ActiveDoc))
+
+        ' Without the form and the folder dialog, a saved part is named in its own folder.
+        mdlProperties.myPropertyOptions.HideForm = True : mdlProperties.myPropertyOptions.HideSaveDialog = True
+        myHost.Run("open " & MakeDoc("h.sldprt", "Number", "AB0050"))
+        PressOkInNumberProgram()
+        myHost.Run("saveas " & myDir & "typed.sldprt")
+        Assert.Equal(Full(myDir & "AB0050.SLDPRT"), Full(myApp.ActiveDoc.GetPathName()))
     End Sub
 End Class
