@@ -739,8 +739,9 @@ Imports DraleFen.mdlSolidWorks
 
         Dim myForm As New frmPropertiesSplit
         myForm.FileName = suggestedFileName
-        myForm.Populate(docType, False, False)
+        myForm.Populate(docType, True, False)
         Dim myResult As DialogResult = myForm.ShowDialog
+        myForm.Dispose()
 
         If myResult <> DialogResult.OK Then Return 0
 
@@ -815,8 +816,9 @@ Imports DraleFen.mdlSolidWorks
 
           Dim myForm As New frmPropertiesSplit
           myForm.FileName = suggestedFileNames(i)
-          myForm.Populate(docTypes(i), False, False)
+          myForm.Populate(docTypes(i), True, False)
           Dim myResult = myForm.ShowDialog()
+          myForm.Dispose()
           If Not myResult = DialogResult.OK Then Return 0
           virtualFiles(i) = myForm.FileName
 

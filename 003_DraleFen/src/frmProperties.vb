@@ -651,6 +651,7 @@ Public Class frmProperties
                 If Part.GetType = swDocumentTypes_e.swDocDRAWING Then
                     myExt = ".SLDDRW"
                 End If
+                If Strings.Right(tLocation.Text, 1) <> "\" Then tLocation.Text = tLocation.Text & "\"
                 myFilename = tLocation.Text & myFilename & myExt
                 swApp.SetCurrentWorkingDirectory(tLocation.Text)
                 SaveSetting("DraleFen", "PropertySettings", "Path", tLocation.Text)

@@ -42,6 +42,7 @@ Public Class frmPropertiesSplit
         Dim prefix As String = ""
         Dim myNumberFile As String = ""
         isVirtual = inIsVirtual
+        isNew = inIsNew
         docType = adocType
         myAutoNumber = ""
         myAutoNumberFile = ""
@@ -119,8 +120,8 @@ Public Class frmPropertiesSplit
                 If docType = 2 Then ext = ".SLDASM"
                 If docType = 3 Then ext = ".SLDDRW"
 
-                ' No separator is added, so this relies on tLocation ending in "\": "C:\Work\" &
-                ' "0043" & ".SLDPRT".
+                ' The folder is given its "\" when it lacks one: "C:\Work\" & "0043" & ".SLDPRT".
+                If Strings.Right(tLocation.Text, 1) <> "\" Then tLocation.Text = tLocation.Text & "\"
                 myFilename = tLocation.Text & myFilename & ext
 
                 ' The working directory and saved path are updated before the overwrite prompt, so

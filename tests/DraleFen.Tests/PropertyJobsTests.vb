@@ -633,4 +633,30 @@ Public Class PropertyJobsTests
         myHost.Run("saveas " & myDir & "typed.sldprt")
         Assert.Equal(Full(myDir & "AB0050.SLDPRT"), Full(myApp.ActiveDoc.GetPathName()))
     End Sub
+
+    <Fact>
+    Public Sub FileNamePromptsAddTheFoldersSeparatorAndRefuseABlankNumber()
+        Dim comp = MakeDoc("c.sldprt", "Number", "C7")
+        UseNumbers("P")
+        Start(Prop("Description", 0))
+        myHost.Run("new assembly", "addcomponent " & comp)
+        Directory.CreateDirectory(myDir & "sub")
+        SaveSetting("DraleFen", "PropertySettings", "Path", myDir & "sub")
+        Dim name As String = Nothing
+        UiSteps.Play(Sub() name = myApp.PromptForFilename(comp, 1, 1), AddressOf Ok)
+        Assert.Equal(Full(myDir & "sub/C7.SLDPRT"), Full(name))
+
+        SaveSetting("DraleFen", "PropertySettings", "Path", myDir & "sub")
+        UiSteps.Play(Sub() name = myApp.PromptForFilename(myDir & "other.sldprt", 1, 1),
+                     Sub(f)
+                         CType(f, frmPropertiesSplit).tNumber.Text = ""
+                         Ok(f)
+                     End Sub,
+                     Sub(f) Answer(f, "OK"),
+                     Sub(f)
+                         CType(f, frmPropertiesSplit).tNumber.Text = "P0044"
+                         Ok(f)
+                     End Sub)
+        Assert.Equal(Full(myDir & "sub/P0044.SLDPRT"), Full(name))
+    End Sub
 End Class
