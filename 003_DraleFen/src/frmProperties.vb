@@ -759,6 +759,8 @@ Public Class frmProperties
             'Delete or create the Temp file
             Try
                 myTempFile = Replace(myAutoNumberFile, ".txt", "-temp.txt", 1, -1, CompareMethod.Text)
+                ' A number file without ".txt" would be its own temp file and be deleted below.
+                If myTempFile = myAutoNumberFile Then myTempFile = myAutoNumberFile & "-temp.txt"
 
                 If IO.File.Exists(myTempFile) Then
                     Try

@@ -194,6 +194,8 @@ Public Class frmPropertiesSplit
         If myAutoNumber <> "" And System.IO.File.Exists(myAutoNumberFile) Then
             Try
                 myTempFile = Replace(myAutoNumberFile, ".txt", "-temp.txt")
+                ' A number file without ".txt" would be its own temp file and be deleted below.
+                If myTempFile = myAutoNumberFile Then myTempFile = myAutoNumberFile & "-temp.txt"
                 If System.IO.File.Exists(myTempFile) Then
                     Try
                         System.IO.File.Delete(myTempFile)

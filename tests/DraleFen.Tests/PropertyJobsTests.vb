@@ -635,6 +635,18 @@ Public Class PropertyJobsTests
     End Sub
 
     <Fact>
+    Public Sub CancelHandsBackANumberFromAFileWithoutTxt()
+        File.WriteAllLines(myDir & "Numbers", {"0041"})
+        myOptions.UseNumbering = True : myOptions.NumberTxt = myDir & "Numbers" : myOptions.PartPrefix = "P"
+        Start(Prop("Description", 0))
+        myHost.Run("new part")
+        ' Closes the form and then the file-name prompt (and, were the number file lost, an error message).
+        Dim close As Action(Of Form) = Sub(f) f.Close()
+        Run("saveas " & myDir & "typed.sldprt", close, close, close)
+        Assert.Equal({"0041"}, File.ReadAllLines(myDir & "Numbers"))
+    End Sub
+
+    <Fact>
     Public Sub FileNamePromptsAddTheFoldersSeparatorAndRefuseABlankNumber()
         Dim comp = MakeDoc("c.sldprt", "Number", "C7")
         UseNumbers("P")
