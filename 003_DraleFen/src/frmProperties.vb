@@ -440,8 +440,13 @@ Public Class frmProperties
             Next
         Catch ex As Exception
             ' Any failure while building rows lands here, and rows after the failing one stay
-            ' unbuilt.
+            ' unbuilt. Rows before it may not hold their stored values yet, so every row is
+            ' hidden and dropped: closing then writes no property over a stored one.
             MsgBox("Error reading Properties text file. Please examine it and try again - " & ex.Message)
+            For k As Integer = 0 To myDate.Count - 1
+                myLabel(k).Visible = False : myText(k).Visible = False : myCombo(k).Visible = False : myDate(k).Visible = False
+            Next
+            myProperties.Clear()
         End Try
 
     End Sub

@@ -635,6 +635,15 @@ Public Class PropertyJobsTests
     End Sub
 
     <Fact>
+    Public Sub RowsThatCannotAllBeBuiltAreLeftOutAndOkKeepsTheStoredValues()
+        Dim file = MakeDoc("e.sldprt", "Description", "Lid", "Finish", "Paint")
+        Start(Prop("Description", 0), Prop("Finish", 2), Prop("Code", 0))
+        myHost.Run("open " & file)
+        Run("command Custom Properties", Sub(f) Answer(f, "OK"), AddressOf Ok)
+        Assert.Equal(New Dictionary(Of String, String) From {{"Description", "Lid"}, {"Finish", "Paint"}}, Props(myApp.ActiveDoc))
+    End Sub
+
+    <Fact>
     Public Sub CancelHandsBackANumberFromAFileWithoutTxt()
         File.WriteAllLines(myDir & "Numbers", {"0041"})
         myOptions.UseNumbering = True : myOptions.NumberTxt = myDir & "Numbers" : myOptions.PartPrefix = "P"
