@@ -77,9 +77,6 @@ Module mdlProperties
                 tmpProp.PropertyType = swCustomInfoType_e.swCustomInfoUnknown
                 tmpProp.Mandatory = True
                 myPropertyDefs.Properties.Add(tmpProp)
-                ' Returning here skips the options file entirely, so myPropertyOptions keeps
-                ' whatever it held before this call.
-                Return
             End Try
         End If
 

@@ -635,6 +635,18 @@ Public Class PropertyJobsTests
     End Sub
 
     <Fact>
+    Public Sub MalformedDefinitionsStillLoadTheOptions()
+        UseNumbers("Q")
+        Write(myDir & "Options.xml", myOptions)
+        File.WriteAllText(myDir & "Defs.xml", "<clsPropertyDefinitions")
+        myApp = New SldWorks With {.ShowMessages = False}
+        myHost = New Host.HostRunner(myApp, New clsDraleFenAddin)
+        UiSteps.Play(Sub() Assert.True(myHost.Connect()), Sub(f) Answer(f, "OK"))
+        Assert.Equal("Description", mdlProperties.myPropertyDefs.Properties.Single().Name)
+        Assert.Equal(myDir & "Numbers.txt", mdlProperties.myPropertyOptions.NumberTxt)
+    End Sub
+
+    <Fact>
     Public Sub RowsThatCannotAllBeBuiltAreLeftOutAndOkKeepsTheStoredValues()
         Dim file = MakeDoc("e.sldprt", "Description", "Lid", "Finish", "Paint")
         Start(Prop("Description", 0), Prop("Finish", 2), Prop("Code", 0))
