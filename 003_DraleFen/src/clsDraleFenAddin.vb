@@ -469,23 +469,31 @@ Imports DraleFen.mdlSolidWorks
     ' GDI+ takes the name as it is, so the "\" that myAppPath ends with must suit this system.
     SourceImageFilename = SourceImageFilename.Replace("\"c, IO.Path.DirectorySeparatorChar)
     TargetImageFilename = TargetImageFilename.Replace("\"c, IO.Path.DirectorySeparatorChar)
-    Dim myBitMap As New System.Drawing.Bitmap(SourceImageFilename)
+    Dim myBitMap As System.Drawing.Bitmap = Nothing
+    Dim newBitMap As System.Drawing.Bitmap = Nothing
+    ' A strip that cannot be read or written leaves the large icons as they were: the bitmaps are
+    ' still released and the add-in goes on loading.
+    Try
+      myBitMap = New System.Drawing.Bitmap(SourceImageFilename)
 
-    ' Double to Integer conversion rounds half to even. A width of 15 * 1.5 = 22.5 becomes 22.
-    Dim newWidth As Integer = myBitMap.Width * ScaleFactor
-    Dim newHeight As Integer = myBitMap.Height * ScaleFactor
+      ' Double to Integer conversion rounds half to even. A width of 15 * 1.5 = 22.5 becomes 22.
+      Dim newWidth As Integer = myBitMap.Width * ScaleFactor
+      Dim newHeight As Integer = myBitMap.Height * ScaleFactor
 
-    Dim newBitMap As New System.Drawing.Bitmap(newWidth, newHeight)
+      newBitMap = New System.Drawing.Bitmap(newWidth, newHeight)
 
-    Dim myGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(newBitMap)
-    ' Nearest neighbour keeps hard pixel edges and does not blend neighbouring icons in the strip.
-    myGraphics.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.NearestNeighbor
-    myGraphics.DrawImage(myBitMap, New System.Drawing.Rectangle(0, 0, newWidth, newHeight), New System.Drawing.Rectangle(0, 0, myBitMap.Width, myBitMap.Height), System.Drawing.GraphicsUnit.Pixel)
-    myGraphics.Dispose()
+      Dim myGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(newBitMap)
+      ' Nearest neighbour keeps hard pixel edges and does not blend neighbouring icons in the strip.
+      myGraphics.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.NearestNeighbor
+      myGraphics.DrawImage(myBitMap, New System.Drawing.Rectangle(0, 0, newWidth, newHeight), New System.Drawing.Rectangle(0, 0, myBitMap.Width, myBitMap.Height), System.Drawing.GraphicsUnit.Pixel)
+      myGraphics.Dispose()
 
-    newBitMap.Save(TargetImageFilename, System.Drawing.Imaging.ImageFormat.Bmp)
-    myBitMap.Dispose()
-    newBitMap.Dispose()
+      newBitMap.Save(TargetImageFilename, System.Drawing.Imaging.ImageFormat.Bmp)
+    Catch ex As Exception
+    Finally
+      If myBitMap IsNot Nothing Then myBitMap.Dispose()
+      If newBitMap IsNot Nothing Then newBitMap.Dispose()
+    End Try
 
   End Sub
   Public Sub RemoveCommandMgr()

@@ -62,4 +62,22 @@ Public Class LoadingTests
             If Directory.Exists(macros) Then Directory.Delete(macros, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub UnreadableToolbarBitmapStillLoadsTheCommandGroup()
+        Dim bmp = Path.Combine(Path.GetDirectoryName(GetType(clsDraleFenAddin).Assembly.Location), "ToolbarSmall.bmp")
+        Dim good = File.ReadAllBytes(bmp)
+        File.WriteAllText(bmp, "")
+        Try
+            mdlGlobals.myEnablePropertiesAddin = True
+            Dim app As New SldWorks With {.ShowMessages = False}
+            Dim host As New Host.HostRunner(app, New clsDraleFenAddin)
+            Assert.True(host.Connect())
+            Assert.NotEmpty(app.Commands.Groups)
+            Assert.True(host.Disconnect())
+        Finally
+            SetFlags(False)
+            File.WriteAllBytes(bmp, good)
+        End Try
+    End Sub
 End Class
