@@ -805,6 +805,7 @@ Public Class frmProperties
                 End Try
 
             Catch ex As Exception
+                If mReader IsNot Nothing Then mReader.Close()
                 MsgBox(ex.ToString)
                 Exit Sub
             End Try

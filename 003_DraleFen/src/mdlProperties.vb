@@ -62,9 +62,9 @@ Module mdlProperties
                 Dim tmpDefs As New clsPropertyDefinitions
                 Dim s As System.Xml.Serialization.XmlSerializer
                 s = New System.Xml.Serialization.XmlSerializer(GetType(clsPropertyDefinitions))
-                Dim reader As New System.IO.StreamReader(myPropertyDefinitionsFile)
-                tmpDefs = s.Deserialize(reader)
-                reader.Close()
+                Using reader As New System.IO.StreamReader(myPropertyDefinitionsFile)
+                    tmpDefs = s.Deserialize(reader)
+                End Using
                 ' The definitions are assigned only after a complete read, so a failed read never
                 ' leaves a partly filled set.
                 myPropertyDefs = tmpDefs
@@ -103,9 +103,9 @@ Module mdlProperties
                 Dim tmpOptions As New clsPropertyOptions
                 Dim s As System.Xml.Serialization.XmlSerializer
                 s = New System.Xml.Serialization.XmlSerializer(GetType(clsPropertyOptions))
-                Dim reader As New System.IO.StreamReader(myPropertyOptionsFile)
-                tmpOptions = s.Deserialize(reader)
-                reader.Close()
+                Using reader As New System.IO.StreamReader(myPropertyOptionsFile)
+                    tmpOptions = s.Deserialize(reader)
+                End Using
                 myPropertyOptions = tmpOptions
             Catch ex As Exception
                 MsgBox("Error reading the Property Options File " & _
@@ -186,8 +186,9 @@ Module mdlProperties
 
         myMgr = Part.Extension.CustomPropertyManager("")
         ' Get the property values
+        Dim writer As System.IO.StreamWriter = Nothing
         Try
-            Dim writer As New System.IO.StreamWriter(myInput)
+            writer = New System.IO.StreamWriter(myInput)
 
             Try
                 ' A failure reading existing properties is ignored so the material, weight and
@@ -219,6 +220,7 @@ Module mdlProperties
             writer.Close()
 
         Catch ex As Exception
+            If writer IsNot Nothing Then writer.Close()
             MsgBox("Error in generating part number: " & ex.Message)
             Return DialogResult.Cancel
         End Try
