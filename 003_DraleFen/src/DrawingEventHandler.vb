@@ -74,6 +74,7 @@ Partial Public Class DrawingEventHandler
                 Dim objForm As New frmProperties
                 objForm.Populate(ConfigName, True, False, False)
                 dr = objForm.ShowDialog()
+                objForm.Dispose()
             ElseIf myPropertyOptions.UseNumbering Then
                 dr = GetPartNumber(False, False, False)
                 If dr = Windows.Forms.DialogResult.Ignore Then

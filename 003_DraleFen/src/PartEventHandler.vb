@@ -40,12 +40,13 @@ Partial Public Class PartEventHandler
         ' Only a newly added configuration opens the form, and only when the add-in switch and
         ' every option allow it. Other added items are ignored.
         If EntityType = swNotifyEntityType_e.swNotifyConfiguration And Not myIgnoreConfigs And myPropertyOptions.ManageConfigs And myPropertyOptions.EnableProperties And myEnablePropertiesAddin Then
-            Dim objForm As New frmProperties
+            Dim objForm As frmProperties
             Dim dr As DialogResult
             If Not myPropertyOptions.HideForm Then
                 objForm = New frmProperties
                 objForm.Populate(itemName, True, False, False)
                 dr = objForm.ShowDialog()
+                objForm.Dispose()
             Else
                 If myPropertyOptions.UseNumbering Then
                     dr = GetPartNumber(False, False, False)
