@@ -403,7 +403,9 @@ Public Class frmProperties
             For i = 0 To myProperties.Count - 1
 
                 If myProperties(i).PropertyType = 0 Or myProperties(i).PropertyType = 3 Or myProperties(i).PropertyType = 4 Then
-                    myText(i).Text = GetVariable(myCustPropMgr, myProperties(i).Name)
+                    ' A blank stored value keeps what the generator filled in above.
+                    myVar = GetVariable(myCustPropMgr, myProperties(i).Name)
+                    If myVar <> "" Then myText(i).Text = myVar
                     myText(i).TabIndex = i
                 ElseIf myProperties(i).PropertyType = 6 Or myProperties(i).PropertyType = 5 Then
                     myVar = GetVariable(myCustPropMgr, myProperties(i).Name)
@@ -438,8 +440,13 @@ Public Class frmProperties
             Next
         Catch ex As Exception
             ' Any failure while building rows lands here, and rows after the failing one stay
-            ' unbuilt.
+            ' unbuilt. Rows before it may not hold their stored values yet, so every row is
+            ' hidden and dropped: closing then writes no property over a stored one.
             MsgBox("Error reading Properties text file. Please examine it and try again - " & ex.Message)
+            For k As Integer = 0 To myDate.Count - 1
+                myLabel(k).Visible = False : myText(k).Visible = False : myCombo(k).Visible = False : myDate(k).Visible = False
+            Next
+            myProperties.Clear()
         End Try
 
     End Sub
@@ -649,6 +656,7 @@ Public Class frmProperties
                 If Part.GetType = swDocumentTypes_e.swDocDRAWING Then
                     myExt = ".SLDDRW"
                 End If
+                If Strings.Right(tLocation.Text, 1) <> "\" Then tLocation.Text = tLocation.Text & "\"
                 myFilename = tLocation.Text & myFilename & myExt
                 swApp.SetCurrentWorkingDirectory(tLocation.Text)
                 SaveSetting("DraleFen", "PropertySettings", "Path", tLocation.Text)
@@ -756,6 +764,8 @@ Public Class frmProperties
             'Delete or create the Temp file
             Try
                 myTempFile = Replace(myAutoNumberFile, ".txt", "-temp.txt", 1, -1, CompareMethod.Text)
+                ' A number file without ".txt" would be its own temp file and be deleted below.
+                If myTempFile = myAutoNumberFile Then myTempFile = myAutoNumberFile & "-temp.txt"
 
                 If IO.File.Exists(myTempFile) Then
                     Try
@@ -795,6 +805,7 @@ Public Class frmProperties
                 End Try
 
             Catch ex As Exception
+                If mReader IsNot Nothing Then mReader.Close()
                 MsgBox(ex.ToString)
                 Exit Sub
             End Try
@@ -1009,10 +1020,12 @@ Public Class frmProperties
                         ' row. Number and Location lines also reach this loop and are kept as
                         ' extra properties unless a property bears that name.
                         If myValue = myItems(0) Then
-                            If myText(i).Visible And Not myText(i).ReadOnly Then
-                                myText(i).Text = myItems(1)
-                            ElseIf myCombo(i).Visible Then
+                            ' A list row is told by its type: run from Populate, before the form is
+                            ' shown, the generator finds no row Visible.
+                            If myProperties(i).PropertyType = 1 Or myProperties(i).PropertyType = 2 Or myProperties(i).PropertyType = 7 Then
                                 myCombo(i).Text = myItems(1)
+                            ElseIf Not myText(i).ReadOnly Then
+                                myText(i).Text = myItems(1)
                             End If
                             GoTo BreakThrough
                         End If

@@ -62,9 +62,9 @@ Module mdlProperties
                 Dim tmpDefs As New clsPropertyDefinitions
                 Dim s As System.Xml.Serialization.XmlSerializer
                 s = New System.Xml.Serialization.XmlSerializer(GetType(clsPropertyDefinitions))
-                Dim reader As New System.IO.StreamReader(myPropertyDefinitionsFile)
-                tmpDefs = s.Deserialize(reader)
-                reader.Close()
+                Using reader As New System.IO.StreamReader(myPropertyDefinitionsFile)
+                    tmpDefs = s.Deserialize(reader)
+                End Using
                 ' The definitions are assigned only after a complete read, so a failed read never
                 ' leaves a partly filled set.
                 myPropertyDefs = tmpDefs
@@ -77,9 +77,6 @@ Module mdlProperties
                 tmpProp.PropertyType = swCustomInfoType_e.swCustomInfoUnknown
                 tmpProp.Mandatory = True
                 myPropertyDefs.Properties.Add(tmpProp)
-                ' Returning here skips the options file entirely, so myPropertyOptions keeps
-                ' whatever it held before this call.
-                Return
             End Try
         End If
 
@@ -106,9 +103,9 @@ Module mdlProperties
                 Dim tmpOptions As New clsPropertyOptions
                 Dim s As System.Xml.Serialization.XmlSerializer
                 s = New System.Xml.Serialization.XmlSerializer(GetType(clsPropertyOptions))
-                Dim reader As New System.IO.StreamReader(myPropertyOptionsFile)
-                tmpOptions = s.Deserialize(reader)
-                reader.Close()
+                Using reader As New System.IO.StreamReader(myPropertyOptionsFile)
+                    tmpOptions = s.Deserialize(reader)
+                End Using
                 myPropertyOptions = tmpOptions
             Catch ex As Exception
                 MsgBox("Error reading the Property Options File " & _
@@ -189,8 +186,9 @@ Module mdlProperties
 
         myMgr = Part.Extension.CustomPropertyManager("")
         ' Get the property values
+        Dim writer As System.IO.StreamWriter = Nothing
         Try
-            Dim writer As New System.IO.StreamWriter(myInput)
+            writer = New System.IO.StreamWriter(myInput)
 
             Try
                 ' A failure reading existing properties is ignored so the material, weight and
@@ -222,6 +220,7 @@ Module mdlProperties
             writer.Close()
 
         Catch ex As Exception
+            If writer IsNot Nothing Then writer.Close()
             MsgBox("Error in generating part number: " & ex.Message)
             Return DialogResult.Cancel
         End Try
@@ -367,7 +366,8 @@ Module mdlProperties
 
         myFilename = myNumber
 
-        ' Name the part
+        ' Name the part; the folder from the document or the generator gets its "\" here too.
+        If Right(myLocation, 1) <> "\" Then myLocation = myLocation & "\"
         If Not isVirtual Then
             If Not isVirtualSave Then
                 If Part.GetType = swDocumentTypes_e.swDocPART Then myExt = ".SLDPRT"

@@ -609,8 +609,8 @@ Public Class PropertyJobsTests
             End Sub)
         Assert.Equal({"solidworks materials", "S275"}, {myApp.ActiveDoc.MaterialDatabase, myApp.ActiveDoc.Material})
     End Sub
-    <Fact>
-    Public Sub HideFormSaveAsTakesTheNumberFromTheNumberProgram()
+    ''' <summary>Numbering by a copy of SoltaRex, whose one prefix AB has reached 0041.</summary>
+    Private Sub UseNumberProgram()
         Dim num = myDir & "num/"
         Directory.CreateDirectory(num & "reg")
         For Each f In Directory.GetFiles(Path.GetFullPath(GetType(clsDraleFenAddin).Assembly.Location & "/../../../../../../002_SoltaRex/src/bin/Debug/net48"))
@@ -619,14 +619,101 @@ Public Class PropertyJobsTests
         File.WriteAllLines(num & "Options.txt", {"TextFileFolder," & num & "reg"})
         File.WriteAllLines(num & "reg/Prefixes.txt", {"AB"})
         File.WriteAllLines(num & "reg/AB Numbers.txt", {"0041"})
-        myOptions.HideForm = True : myOptions.UseNumbering = True : myOptions.NumberExe = num & "SoltaRex.exe"
+        myOptions.UseNumbering = True : myOptions.NumberExe = num & "SoltaRex.exe"
+    End Sub
+
+    Private Shared Sub PressOkInNumberProgram()
+        Process.Start("xdotool", "search --sync --name ""CALDAVIO Number"" key --window %1 Return")
+    End Sub
+
+    <Fact>
+    Public Sub HideFormSaveAsTakesTheNumberFromTheNumberProgram()
+        UseNumberProgram()
+        myOptions.HideForm = True
         Start(Prop("Description", 0))
         myHost.Run("new part")
         myApp.ActiveDoc.Extension.CustomPropertyManager("").Add2("Number", 30, "AB0042")
-        Process.Start("xdotool", "search --sync --name ""CALDAVIO Number"" key --window %1 Return")
+        PressOkInNumberProgram()
         Run("saveas " & myDir & "typed.sldprt", Sub(f) Press(f, "OK"))
         Assert.Equal(Full(myDir & "AB0042.SLDPRT"), Full(myApp.ActiveDoc.GetPathName()))
         Assert.Equal(New Dictionary(Of String, String) From {{"Number", "AB0042"}, {"Prefix", "AB"}}, Props(myApp.ActiveDoc))
-        Assert.Equal({"Number,AB0042", "SWMaterial,", "MaterialLib,", "SWWeight,0", "PartType,1"}, File.ReadAllLines(num & "Input.txt"))
+        Assert.Equal({"Number,AB0042", "SWMaterial,", "MaterialLib,", "SWWeight,0", "PartType,1"}, File.ReadAllLines(myDir & "num/Input.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub NumberProgramRunAtOnceFillsRowsAndASavedPartStaysInItsFolder()
+        UseNumberProgram()
+        Start(Prop("Prefix", 0))
+        myHost.Run("new part")
+        myApp.ActiveDoc.Extension.CustomPropertyManager("").Add2("Number", 30, "AB0042")
+        PressOkInNumberProgram()
+        Run("saveas " & myDir & "typed.sldprt", AddressOf Ok)
+        Assert.Equal(New Dictionary(Of String, String) From {{"Number", "AB0042"}, {"Prefix", "AB"}}, Props(myApp.ActiveDoc))
+
+        ' Without the form and the folder dialog, a saved part is named in its own folder.
+        mdlProperties.myPropertyOptions.HideForm = True : mdlProperties.myPropertyOptions.HideSaveDialog = True
+        myHost.Run("open " & MakeDoc("h.sldprt", "Number", "AB0050"))
+        PressOkInNumberProgram()
+        myHost.Run("saveas " & myDir & "typed.sldprt")
+        Assert.Equal(Full(myDir & "AB0050.SLDPRT"), Full(myApp.ActiveDoc.GetPathName()))
+    End Sub
+
+    <Fact>
+    Public Sub MalformedDefinitionsStillLoadTheOptions()
+        UseNumbers("Q")
+        Write(myDir & "Options.xml", myOptions)
+        File.WriteAllText(myDir & "Defs.xml", "<clsPropertyDefinitions")
+        myApp = New SldWorks With {.ShowMessages = False}
+        myHost = New Host.HostRunner(myApp, New clsDraleFenAddin)
+        UiSteps.Play(Sub() Assert.True(myHost.Connect()), Sub(f) Answer(f, "OK"))
+        Assert.Equal("Description", mdlProperties.myPropertyDefs.Properties.Single().Name)
+        Assert.Equal(myDir & "Numbers.txt", mdlProperties.myPropertyOptions.NumberTxt)
+    End Sub
+
+    <Fact>
+    Public Sub RowsThatCannotAllBeBuiltAreLeftOutAndOkKeepsTheStoredValues()
+        Dim file = MakeDoc("e.sldprt", "Description", "Lid", "Finish", "Paint")
+        Start(Prop("Description", 0), Prop("Finish", 2), Prop("Code", 0))
+        myHost.Run("open " & file)
+        Run("command Custom Properties", Sub(f) Answer(f, "OK"), AddressOf Ok)
+        Assert.Equal(New Dictionary(Of String, String) From {{"Description", "Lid"}, {"Finish", "Paint"}}, Props(myApp.ActiveDoc))
+    End Sub
+
+    <Fact>
+    Public Sub CancelHandsBackANumberFromAFileWithoutTxt()
+        File.WriteAllLines(myDir & "Numbers", {"0041"})
+        myOptions.UseNumbering = True : myOptions.NumberTxt = myDir & "Numbers" : myOptions.PartPrefix = "P"
+        Start(Prop("Description", 0))
+        myHost.Run("new part")
+        ' Closes the form and then the file-name prompt (and, were the number file lost, an error message).
+        Dim close As Action(Of Form) = Sub(f) f.Close()
+        Run("saveas " & myDir & "typed.sldprt", close, close, close)
+        Assert.Equal({"0041"}, File.ReadAllLines(myDir & "Numbers"))
+    End Sub
+
+    <Fact>
+    Public Sub FileNamePromptsAddTheFoldersSeparatorAndRefuseABlankNumber()
+        Dim comp = MakeDoc("c.sldprt", "Number", "C7")
+        UseNumbers("P")
+        Start(Prop("Description", 0))
+        myHost.Run("new assembly", "addcomponent " & comp)
+        Directory.CreateDirectory(myDir & "sub")
+        SaveSetting("DraleFen", "PropertySettings", "Path", myDir & "sub")
+        Dim name As String = Nothing
+        UiSteps.Play(Sub() name = myApp.PromptForFilename(comp, 1, 1), AddressOf Ok)
+        Assert.Equal(Full(myDir & "sub/C7.SLDPRT"), Full(name))
+
+        SaveSetting("DraleFen", "PropertySettings", "Path", myDir & "sub")
+        UiSteps.Play(Sub() name = myApp.PromptForFilename(myDir & "other.sldprt", 1, 1),
+                     Sub(f)
+                         CType(f, frmPropertiesSplit).tNumber.Text = ""
+                         Ok(f)
+                     End Sub,
+                     Sub(f) Answer(f, "OK"),
+                     Sub(f)
+                         CType(f, frmPropertiesSplit).tNumber.Text = "P0044"
+                         Ok(f)
+                     End Sub)
+        Assert.Equal(Full(myDir & "sub/P0044.SLDPRT"), Full(name))
     End Sub
 End Class
