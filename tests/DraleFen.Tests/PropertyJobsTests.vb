@@ -141,6 +141,7 @@ Public Class PropertyJobsTests
         Assert.Equal("Steel A", myApp.ActiveDoc.Material)
         Assert.Equal("lib", myApp.ActiveDoc.MaterialDatabase)
     End Sub
+
     <Fact>
     Public Sub RefusedOkLeavesTheRowsLive()
         Dim file = MakeDoc("r.sldprt")
@@ -534,6 +535,7 @@ Public Class PropertyJobsTests
             Assert.Equal("tpl", doc.Extension.GetUserPreferenceString(8, 0))
         Next
     End Sub
+
     <Fact>
     Public Sub DefinitionsFromNoneAndFromALegacyPropertiesFile()
         File.WriteAllLines(myDir & "Properties.txt", {"' legacy", "Number", "TEXT", "Y", "x", "", "Description", "TEXT", "Y", "x", "Weight", "REAL", "N", "x",
@@ -569,6 +571,7 @@ Public Class PropertyJobsTests
         Assert.Equal({"Provider=x", "SELECT [Name] FROM [Suppliers]"}, {defs(7).DBConnectionString, defs(7).DBQuery})
         Assert.Equal(8, Read(Of clsPropertyDefinitions)(myDir & "Defs.xml").Properties.Count)
     End Sub
+
     <Fact>
     Public Sub ListAndLookupDialogsKeepEachEntryWithItsValue()
         Start(Prop("Finish", 2, list:="Paint|Plate"), Prop("Coat", 1), Prop("Grade", 1), Prop("Author", 6, list:="jdoe" & vbTab & "|ann" & vbTab & "Ann"))
@@ -592,6 +595,7 @@ Public Class PropertyJobsTests
             End Sub,
             Sub(f) Press(f, "Cancel"))
     End Sub
+
     <Fact>
     Public Sub ImportedMaterialListSetsTheMaterialOfAPart()
         File.WriteAllLines(myDir & "Properties.txt", {"Material", "LIST", "N", "Steel,S275", "$$END"})
