@@ -515,20 +515,7 @@ Public Module mdlExportDXF
 
             'The points must be closed for the blue plugin to work. A 3DFACE holds four corners,
             ' so only a triangle gets its first corner again.
-            If myPoints.Count = 3 Then
-                myEdge = myVertices(0)
-                myVertex = myEdge.GetStartVertex
-
-                myPoint = New clsPoint3d
-
-                myPts = myVertex.GetPoint
-
-                myPoint.x = myPts(0) * 1000
-                myPoint.y = -myPts(2) * 1000
-                myPoint.z = myPts(1) * 1000
-
-                myPoints.Add(myPoint)
-            End If
+            If myPoints.Count = 3 Then myPoints.Add(myPoints(0))
 
             OutputFace(SW, myPoints)
 
