@@ -13,7 +13,7 @@ Public Class frmSoltaRex
     ''' OK keeps the reserved number, but the dialog stays open while no number is shown. Any other
     ''' way of closing hands the reserved number back to the register.
     ''' </summary>
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmSoltaRex_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If DialogResult = DialogResult.OK Then
             If cPrefix.Text = "" Or tNumber.Text = "" Then
                 MsgBox("Please choose a Prefix")
@@ -109,8 +109,6 @@ Public Class frmSoltaRex
         myTextFilePath2 = myTextFileFolder & "\" & lastPrefix & " Numbers2.txt"
         Dim myTextFile As StreamReader
         Dim myRewrite As StreamWriter
-        Dim curNum As String
-        curNum = lastNumber
         myTextFile = New StreamReader(myTextFilePath)
 
         If File.Exists(myTextFilePath2) Then
