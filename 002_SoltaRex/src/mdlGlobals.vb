@@ -18,16 +18,16 @@ Module mdlGlobals
             'Delete outputfile
             If File.Exists(myAppPath & "Output.txt") Then File.Delete(myAppPath & "Output.txt")
 
-            Dim MyNumber As New frmSoltaRex
+            Dim MyForm As New frmSoltaRex
             ' An add-in hands back a number it did not use as the only argument: it is released
             ' from its prefix's register and no window is shown.
             If cmdArgs.Length > 0 Then
-                MyNumber.ReleaseNumber(cmdArgs(0))
+                MyForm.ReleaseNumber(cmdArgs(0))
                 Exit Sub
             End If
             ' The prefix list must be filled before Input.txt is read, or no prefix can be
             ' matched.
-            MyNumber.Populate()
+            MyForm.Populate()
 
             'Put in default values
             If File.Exists(myAppPath & "Input.txt") Then
@@ -49,14 +49,14 @@ Module mdlGlobals
                             curNum = mySplit(1)
 
                             ' Shows the given number without reserving it in any register.
-                            MyNumber.tNumber.Text = curNum
+                            MyForm.tNumber.Text = curNum
 
                             curPrefix = NumberPrefix(curNum)
 
                             ' Only a prefix already in the list is selected.
                             If curPrefix <> "" Then
-                                If MyNumber.cPrefix.Items.IndexOf(curPrefix) > -1 Then
-                                    MyNumber.cPrefix.SelectedIndex = (MyNumber.cPrefix.Items.IndexOf(curPrefix))
+                                If MyForm.cPrefix.Items.IndexOf(curPrefix) > -1 Then
+                                    MyForm.cPrefix.SelectedIndex = MyForm.cPrefix.Items.IndexOf(curPrefix)
                                 End If
                             End If
 
@@ -70,7 +70,7 @@ Module mdlGlobals
             End If
 
             Dim MyReturn As DialogResult
-            MyReturn = MyNumber.ShowDialog
+            MyReturn = MyForm.ShowDialog
 
             If MyReturn <> Windows.Forms.DialogResult.OK Then
                 Exit Sub
@@ -79,11 +79,11 @@ Module mdlGlobals
             Dim MyWriter As StreamWriter
             ' Written only after OK, as the two lines Number,<value> and Prefix,<prefix>.
             MyWriter = New System.IO.StreamWriter(myAppPath & "Output.txt", False)
-            MyWriter.WriteLine("Number," & MyNumber.tNumber.Text)
-            MyWriter.WriteLine("Prefix," & MyNumber.cPrefix.Text)
+            MyWriter.WriteLine("Number," & MyForm.tNumber.Text)
+            MyWriter.WriteLine("Prefix," & MyForm.cPrefix.Text)
             MyWriter.Close()
 
-            MyNumber.Dispose()
+            MyForm.Dispose()
 
         Catch ex As Exception
             'Error
