@@ -209,8 +209,8 @@ Public Class AssemblyEventHandler
             Part = myComp.GetModelDoc
 
             Dim myConnection As New SqlClient.SqlConnection
-            Dim myEDPMCommand As SqlClient.SqlCommand
-            Dim myEDPMReader As SqlClient.SqlDataReader
+            Dim myEPDMCommand As SqlClient.SqlCommand
+            Dim myEPDMReader As SqlClient.SqlDataReader
             Dim myDocumentID As Integer
 
             Try
@@ -224,47 +224,47 @@ Public Class AssemblyEventHandler
 
 
             Try
-                myEDPMCommand = New SqlClient.SqlCommand
+                myEPDMCommand = New SqlClient.SqlCommand
                 myDocumentID = 0
 
-                myEDPMCommand.Connection = myConnection
+                myEPDMCommand.Connection = myConnection
 
                 ' Matches on file name only, so among several non-deleted documents with that name
                 ' the highest DocumentID wins.
-                myEDPMCommand.CommandText = "SELECT TOP 1 DocumentID FROM Documents WHERE FileName=@FileName AND Deleted=0 ORDER BY DocumentID Desc"
+                myEPDMCommand.CommandText = "SELECT TOP 1 DocumentID FROM Documents WHERE FileName=@FileName AND Deleted=0 ORDER BY DocumentID Desc"
                 ' An unsaved model has an empty path; If keeps the parameter value from being
                 ' Nothing.
-                myEDPMCommand.Parameters.AddWithValue("@FileName", If(IO.Path.GetFileName(Part.GetPathName), ""))
+                myEPDMCommand.Parameters.AddWithValue("@FileName", If(IO.Path.GetFileName(Part.GetPathName), ""))
 
-                myEDPMReader = myEDPMCommand.ExecuteReader
+                myEPDMReader = myEPDMCommand.ExecuteReader
 
-                If myEDPMReader.Read Then myDocumentID = myEDPMReader("DocumentID")
+                If myEPDMReader.Read Then myDocumentID = myEPDMReader("DocumentID")
 
                 ' The reader must be closed before the command runs again on the same connection.
-                myEDPMReader.Close()
+                myEPDMReader.Close()
 
                 ' A value of 0 means no document was found; Exit Try still reaches Close below.
                 If myDocumentID = 0 Then Exit Try
 
-                ' myEPDMVariables(i) feeds myEDPMProperties(i), so both lists must have the same
+                ' myEPDMVariables(i) feeds myEPDMProperties(i), so both lists must have the same
                 ' length and order.
                 For i As Integer = 0 To myEPDMVariables.Count - 1
 
                     ' The command is reused, so the old parameters are dropped before each query.
-                    myEDPMCommand.Parameters.Clear()
-                    myEDPMCommand.CommandText = "SELECT TOP 1 ValueText FROM VariableValue WHERE (NOT ValueText IS NULL) AND ValueText<>'' AND DocumentID=@DocumentID AND VariableID IN (Select VariableID FROM Variable WHERE VariableName=@VariableName)"
-                    myEDPMCommand.Parameters.AddWithValue("@DocumentID", myDocumentID)
-                    myEDPMCommand.Parameters.AddWithValue("@VariableName", If(myEPDMVariables(i), ""))
+                    myEPDMCommand.Parameters.Clear()
+                    myEPDMCommand.CommandText = "SELECT TOP 1 ValueText FROM VariableValue WHERE (NOT ValueText IS NULL) AND ValueText<>'' AND DocumentID=@DocumentID AND VariableID IN (Select VariableID FROM Variable WHERE VariableName=@VariableName)"
+                    myEPDMCommand.Parameters.AddWithValue("@DocumentID", myDocumentID)
+                    myEPDMCommand.Parameters.AddWithValue("@VariableName", If(myEPDMVariables(i), ""))
 
-                    myEDPMReader = myEDPMCommand.ExecuteReader
+                    myEPDMReader = myEPDMCommand.ExecuteReader
 
                     ' Only the first non-empty value is used; a missing value leaves the property
                     ' untouched.
-                    If myEDPMReader.Read Then
-                        SetVariable(myEDPMProperties(i), myEDPMReader("ValueText"), True)
+                    If myEPDMReader.Read Then
+                        SetVariable(myEPDMProperties(i), myEPDMReader("ValueText"), True)
                     End If
 
-                    myEDPMReader.Close()
+                    myEPDMReader.Close()
 
                 Next
 

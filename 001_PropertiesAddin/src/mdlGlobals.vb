@@ -58,7 +58,7 @@ Module mdlGlobals
     Public mySQLServer As String = "sqlserver.example"
     Public mySQLDatabase As String = "SampleDatabase"
     Public myEPDMVariables As New List(Of String)
-    Public myEDPMProperties As New List(Of String)
+    Public myEPDMProperties As New List(Of String)
 
     Public Function UserName() As String
         UserName = Environment.UserName
@@ -181,7 +181,7 @@ Module mdlGlobals
                         ' These lists are not cleared by the reset above, so entries from both
                         ' files are kept.
                         If words(0) = "EPDMVariable" Then myEPDMVariables.Add(words(1))
-                        If words(0) = "EPDMProperty" Then myEDPMProperties.Add(words(1))
+                        If words(0) = "EPDMProperty" Then myEPDMProperties.Add(words(1))
 
                     End If
                 End If
