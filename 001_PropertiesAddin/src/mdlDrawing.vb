@@ -55,10 +55,9 @@ Module mdlDrawing
 
         If myModel = "" Then Exit Sub
 
-        myType = 1
-        ' OpenDoc6 uses 1 for a part and 2 for an assembly. Any name containing SLDASM opens as an
-        ' assembly.
-        If InStr(UCase(myModel), "SLDASM") Then myType = 2
+        myType = swDocumentTypes_e.swDocPART
+        ' Any name containing SLDASM opens as an assembly.
+        If InStr(UCase(myModel), "SLDASM") Then myType = swDocumentTypes_e.swDocASSEMBLY
 
         myView.LoadModel()
         swApp.DocumentVisible(False, myType)
@@ -83,7 +82,7 @@ Module mdlDrawing
             Exit Sub
         End If
 
-        Dim myTempName As String
+        Dim myTemplateName As String
 
         ' A "$" in a property value becomes a line break in the note.
         mDesc = Replace(GetVariable("Description"), "$", vbCrLf)
@@ -92,11 +91,11 @@ Module mdlDrawing
         mRemarks = Replace(GetVariable("Used_On"), "$", vbCrLf)
         myRevision = GetVariable("Revision")
 
-        myTempName = GetTempName()
-        SetNote("Description", mDesc, myTempName)
-        SetNote("Finish", mFinish, myTempName)
-        SetNote("Material", mMaterial, myTempName)
-        SetNote("Used_On", mRemarks, myTempName)
+        myTemplateName = GetTemplateName()
+        SetNote("Description", mDesc, myTemplateName)
+        SetNote("Finish", mFinish, myTemplateName)
+        SetNote("Material", mMaterial, myTemplateName)
+        SetNote("Used_On", mRemarks, myTemplateName)
 
         ' Part now points at the model for the next lookups. It must be set back to the drawing
         ' before any SetNote, because SetNote selects notes through Part.
@@ -114,9 +113,9 @@ Module mdlDrawing
 
         Part = myDoc
 
-        Call SetNote("Mod_By", myDeveloper, myTempName)
-        Call SetNote("Mod_Date", myDrawn, myTempName)
-        Call SetNote("Prefix", myPrefix, myTempName)
+        Call SetNote("Mod_By", myDeveloper, myTemplateName)
+        Call SetNote("Mod_Date", myDrawn, myTemplateName)
+        Call SetNote("Prefix", myPrefix, myTemplateName)
 
         GetRevisions(myName, myProject)
 
@@ -126,32 +125,32 @@ Module mdlDrawing
         If i > 0 Then
             GetRevNotes(myName, myProject)
 
-            Call SetNote("Drawn_By", GetInitials(GetCheckedPerson(myName, myProject, "Drawn")), myTempName)
-            Call SetNote("Drawn_Date", GetCheckedDate(myName, myProject, "Drawn"), myTempName)
+            Call SetNote("Drawn_By", GetInitials(GetCheckedPerson(myName, myProject, "Drawn")), myTemplateName)
+            Call SetNote("Drawn_Date", GetCheckedDate(myName, myProject, "Drawn"), myTemplateName)
 
-            Call SetNote("App_By", GetInitials(GetCheckedPerson(myName, myProject, "Approved")), myTempName)
-            Call SetNote("App_Date", GetCheckedDate(myName, myProject, "Approved"), myTempName)
+            Call SetNote("App_By", GetInitials(GetCheckedPerson(myName, myProject, "Approved")), myTemplateName)
+            Call SetNote("App_Date", GetCheckedDate(myName, myProject, "Approved"), myTemplateName)
 
-            Call SetNote("Chkd_By", GetInitials(GetCheckedPerson(myName, myProject, "Checked")), myTempName)
-            Call SetNote("Chkd_Date", GetCheckedDate(myName, myProject, "Checked"), myTempName)
+            Call SetNote("Chkd_By", GetInitials(GetCheckedPerson(myName, myProject, "Checked")), myTemplateName)
+            Call SetNote("Chkd_Date", GetCheckedDate(myName, myProject, "Checked"), myTemplateName)
 
             Dim j As Integer
 
             j = 1
             GetRevNotes(myName, myProject)
             Do While i > 0 And j <= 6
-                Call SetNote("Rev" & j, myRevisions(i), myTempName)
-                Call SetNote("Desc" & j, GetRevisionNote(myName, myProject, myRevisions(i)), myTempName)
+                Call SetNote("Rev" & j, myRevisions(i), myTemplateName)
+                Call SetNote("Desc" & j, GetRevisionNote(myName, myProject, myRevisions(i)), myTemplateName)
                 ' The newest row shows its date and person only when the revision read at the
                 ' start has Approved status. Otherwise those cells are blanked.
                 If j > 1 Or myStatus = "Approved" Then
-                    Call SetNote("Date" & j, GetRevisionDate(myName, myProject, myRevisions(i)), myTempName)
-                    Call SetNote("By" & j, GetInitials(GetRevisionPerson(myName, myProject, myRevisions(i))), myTempName)
+                    Call SetNote("Date" & j, GetRevisionDate(myName, myProject, myRevisions(i)), myTemplateName)
+                    Call SetNote("By" & j, GetInitials(GetRevisionPerson(myName, myProject, myRevisions(i))), myTemplateName)
                 Else
-                    Call SetNote("Date" & j, "    ", myTempName)
-                    Call SetNote("By" & j, "    ", myTempName)
+                    Call SetNote("Date" & j, "    ", myTemplateName)
+                    Call SetNote("By" & j, "    ", myTemplateName)
                 End If
-                Call SetNote("ECN" & j, GetRevisionProperty(myName, myProject, myRevisions(i), "ECN"), myTempName)
+                Call SetNote("ECN" & j, GetRevisionProperty(myName, myProject, myRevisions(i), "ECN"), myTemplateName)
                 i = i - 1
                 j = j + 1
             Loop
@@ -171,9 +170,9 @@ Module mdlDrawing
         myRevision = GetVariable("Revision")
         myStatus = GetRevisionProperty(myName, myProject, myRevision, "Status")
         If myStatus <> "Approved" Then
-            Call SetNote("Status", "NOT APPROVED FOR MANUFACTURE (" & myStatus & ")", myTempName)
+            Call SetNote("Status", "NOT APPROVED FOR MANUFACTURE (" & myStatus & ")", myTemplateName)
         Else
-            Call SetNote("Status", "    ", myTempName)
+            Call SetNote("Status", "    ", myTemplateName)
         End If
 
         Part.ClearSelection()
@@ -181,7 +180,7 @@ Module mdlDrawing
 
     End Sub
 
-    Public Function GetTempName() As String
+    Public Function GetTemplateName() As String
 
         Dim mySheet As Sheet
         Dim myFeature As Object, mySubFeat As Object
@@ -190,7 +189,7 @@ Module mdlDrawing
 
         myFeature = Part.FirstFeature
 
-        ' SetNote reads the selection through selMgr, which is only assigned here, so GetTempName
+        ' SetNote reads the selection through selMgr, which is only assigned here, so GetTemplateName
         ' has to run before the first SetNote.
         selMgr = Part.SelectionManager
 
@@ -211,7 +210,7 @@ Module mdlDrawing
 
     End Function
 
-    Private Sub SetNote(ByRef myNote As String, ByRef myVal As String, ByRef myTempName As String)
+    Private Sub SetNote(ByRef myNote As String, ByRef myVal As String, ByRef myTemplateName As String)
 
         Dim myObj As Object
 
@@ -219,7 +218,7 @@ Module mdlDrawing
 
         ' Notes are addressed as Name@TemplateFeature. If no template was found, or the note does
         ' not exist, nothing is selected and the call returns without writing.
-        Part.SelectByID(myNote & "@" & myTempName, "NOTE", 0, 0, 0)
+        Part.SelectByID(myNote & "@" & myTemplateName, "NOTE", 0, 0, 0)
 
         If selMgr.GetSelectedObjectCount = 0 Then Exit Sub
 
