@@ -249,11 +249,10 @@ Module mdlGlobals
         Dim myNames As Object
         Dim iCnt As Integer
         Dim valOut As String = ""
-        Dim typeOut As String = ""
+        Dim resolvedValOut As String = ""
 
-        ' Type 3 is a drawing. Drawings have only document-level properties, so myConfig is
-        ' ignored for them.
-        If Part.GetType = 3 Then 'drawing
+        ' Drawings have only document-level properties, so myConfig is ignored for them.
+        If Part.GetType = swDocumentTypes_e.swDocDRAWING Then
             myPropMgr = Part.Extension.CustomPropertyManager("")
         Else
             myPropMgr = Part.Extension.CustomPropertyManager(myConfig)
@@ -264,7 +263,7 @@ Module mdlGlobals
 
         For iCnt = 0 To UBound(myNames) Step 1
             If myNames(iCnt) = myVar Then
-                myPropMgr.Get4(myVar, False, valOut, typeOut)
+                myPropMgr.Get4(myVar, False, valOut, resolvedValOut)
                 ' Line breaks are flattened to wrapString so the value stays on one line;
                 ' SetVariable turns them back.
                 Return Replace(valOut, vbCrLf, wrapString)
@@ -279,9 +278,9 @@ Module mdlGlobals
         Dim myNames As Object
         Dim iCnt As Integer
         Dim valOut As String = ""
-        Dim typeOut As String = ""
+        Dim resolvedValOut As String = ""
 
-        If Part.GetType = 3 Then 'drawing
+        If Part.GetType = swDocumentTypes_e.swDocDRAWING Then
             myPropMgr = Part.Extension.CustomPropertyManager("")
         Else
             myPropMgr = Part.Extension.CustomPropertyManager(myConfig)
@@ -292,10 +291,10 @@ Module mdlGlobals
 
         For iCnt = 0 To UBound(myNames) Step 1
             If myNames(iCnt) = myVar Then
-                myPropMgr.Get4(myVar, False, valOut, typeOut)
+                myPropMgr.Get4(myVar, False, valOut, resolvedValOut)
                 ' Returns the second output of Get4, the resolved value (for example the evaluated
                 ' result of a linked expression), not the stored text that GetVariable returns.
-                Return Replace(typeOut, vbCrLf, wrapString)
+                Return Replace(resolvedValOut, vbCrLf, wrapString)
             End If
         Next
 
@@ -314,7 +313,7 @@ Module mdlGlobals
         ' "A$$B" is stored as two lines.
         myVal = Replace(myVal, wrapString, vbCrLf)
 
-        If Part.GetType = 3 Or addToDocument = True Then 'drawing
+        If Part.GetType = swDocumentTypes_e.swDocDRAWING Or addToDocument = True Then
             myPropMgr = Part.Extension.CustomPropertyManager("")
         Else
             myPropMgr = Part.Extension.CustomPropertyManager(myConfig)
@@ -341,7 +340,7 @@ Module mdlGlobals
         ' When the active configuration is named "Default", the value is also mirrored to the
         ' document-level properties. The recursive call passes addToDocument True, so it recurses
         ' only once.
-        If Part.GetType <> 3 And addToDocument = False And myConfig = "Default" Then SetVariable(myVar, myVal, True)
+        If Part.GetType <> swDocumentTypes_e.swDocDRAWING And addToDocument = False And myConfig = "Default" Then SetVariable(myVar, myVal, True)
     End Sub
 
     ''' <summary>
@@ -377,7 +376,7 @@ Module mdlGlobals
         Dim myNames As Object
         Dim confName As String
         Dim propName As String
-        If myDoc.GetType <> 3 Then
+        If myDoc.GetType <> swDocumentTypes_e.swDocDRAWING Then
             myNames = myDoc.GetConfigurationNames
             If Not myNames Is Nothing Then
                 modConfs.AddRange(myNames)
@@ -406,7 +405,7 @@ Module mdlGlobals
 
         DeleteConfigProperty(myDoc, myProp, "")
 
-        If myDoc.GetType <> 3 Then
+        If myDoc.GetType <> swDocumentTypes_e.swDocDRAWING Then
             myNames = myDoc.GetConfigurationNames
             If Not myNames Is Nothing Then
                 modConfs.AddRange(myNames)
