@@ -43,13 +43,13 @@ Public Class frmProperties
 
     Private Sub btnBrowse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnBrowse.Click
         ' Allows selecting location for file save
-        Dim DialogResult As DialogResult
+        Dim myResult As DialogResult
 
         ' Display dialog box
         myLocation = tLocation.Text
         FolderBrowserDialog1.SelectedPath = myLocation
-        DialogResult = FolderBrowserDialog1.ShowDialog()
-        If DialogResult <> Windows.Forms.DialogResult.OK Then
+        myResult = FolderBrowserDialog1.ShowDialog()
+        If myResult <> Windows.Forms.DialogResult.OK Then
             Exit Sub
         End If
         myLocation = FolderBrowserDialog1.SelectedPath
@@ -263,8 +263,7 @@ skipLine:
                     myText(nControls).Visible = True
                     myCombo(nControls).Visible = False
                     myLabel(nControls).Tag = myName
-                    myLabel(nControls).Text = _
-                     Replace(myName, " ", " ") & ":"
+                    myLabel(nControls).Text = myName & ":"
                     myDate(nControls).Visible = False
 
                     If myDefault = "Y" Then myRequired(nControls) = True
@@ -337,8 +336,7 @@ skipLine:
                         myCombo(nControls).BackColor = Color.White
                         If myDefault = "Y" Then myCombo(nControls).BackColor = Color.Red
                         myLabel(nControls).Tag = myName
-                        myLabel(nControls).Text = _
-                         Replace(myName, " ", " ") & ":"
+                        myLabel(nControls).Text = myName & ":"
                         myControlType(nControls) = "LIST"
                     Else
                         myText(nControls).Visible = False
@@ -540,8 +538,7 @@ skipLine:
                             End If
                             myCombo(nControls + i).Visible = True
                             myLabel(nControls + i).Tag = myName
-                            myLabel(nControls + i).Text = _
-                             Replace(myName, " ", " ") & ":"
+                            myLabel(nControls + i).Text = myName & ":"
                         Next
                         myDefault = myRequiredArray(0)
                         myCombo(nControls).BackColor = Color.White
@@ -567,8 +564,7 @@ skipLine:
                     If myDefault = "Y" Then myCombo(nControls).BackColor = Color.Red
                     If myDefault = "Y" Then myRequired(nControls) = True
                     myLabel(nControls).Tag = myName
-                    myLabel(nControls).Text = _
-                     Replace(myName, " ", " ") & ":"
+                    myLabel(nControls).Text = myName & ":"
                     myControlType(nControls) = "DATABASE"
                 ElseIf myType = "LOOKUP" Then
                     myText(nControls).Visible = True
@@ -576,8 +572,7 @@ skipLine:
                     myDate(nControls).Visible = False
                     myControlType(nControls) = "LOOKUP"
                     myLabel(nControls).Tag = myName
-                    myLabel(nControls).Text = _
-                     Replace(myName, " ", " ") & ":"
+                    myLabel(nControls).Text = myName & ":"
                     myText(nControls).BackColor = Color.White
                     ' A required lookup is read-only, so the user gets only the value listed for
                     ' them.
@@ -606,8 +601,7 @@ skipLine:
                     myCombo(nControls).Visible = False
 
                     myLabel(nControls).Tag = myName
-                    myLabel(nControls).Text = _
-                     Replace(myName, " ", " ") & ":"
+                    myLabel(nControls).Text = myName & ":"
                     myText(nControls).BackColor = Color.White
                     myType = myInputFile.ReadLine
                     ' In .NET formats MM means month and mm means minute, so every mm, including
@@ -626,7 +620,7 @@ skipLine:
                 End If
             Loop
             myInputFile.Close()
-            If IsNew Then
+            If isNew Then
                 If Not myNew Then tNumber.Enabled = True
                 btnBrowse.Enabled = True
                 ' Allocation runs only when the numbers file for the document type exists.
@@ -699,7 +693,7 @@ skipLine:
                         End If
                     Else
                         ' The $$END default applies only to new documents with no stored value.
-                        If IsNew Then
+                        If isNew Then
                             If myDefaultValues(i) <> "" Then
                                 myCombo(i).Text = myDefaultValues(i)
                             End If
@@ -757,7 +751,7 @@ skipLine:
         ' material is applied only when the chosen text differs from this stored value.
         Dim myMaterial As String = GetVariable("Material")
 
-        If tNumber.Text = "" And IsNew Then
+        If tNumber.Text = "" And isNew Then
             MsgBox("Number cannot be blank.")
             tNumber.Focus()
             ' Setting e.Cancel keeps the dialog open so the field can be corrected.
@@ -845,7 +839,7 @@ skipLine:
                 End If
             End If
         Next
-        If IsNew Or isVirtualSave Then
+        If isNew Or isVirtualSave Then
             SetVariable("Number", tNumber.Text, False)
             myString = tNumber.Text
             ' With number P1001 and description Bracket this gives P1001_Bracket, before the
@@ -858,7 +852,7 @@ skipLine:
                 ' must end with a backslash, as btnBrowse_Click ensures.
                 If Part.GetType = swDocumentTypes_e.swDocDRAWING Then myExtension = ".SLDDRW"
                 ' Create path to save file based on selected location and file number
-                myString = (tLocation.Text & myString & myExtension)
+                myString = tLocation.Text & myString & myExtension
 
                 ' Save path to swApp so it doesn't lose it on saveas
                 swApp.SetCurrentWorkingDirectory(tLocation.Text)
@@ -891,7 +885,7 @@ skipLine:
                     If Part.GetType = swDocumentTypes_e.swDocASSEMBLY Then myExtension = ".SLDASM"
                     If Part.GetType = swDocumentTypes_e.swDocDRAWING Then myExtension = ".SLDDRW"
                     ' Create path to save file based on selected location and file number
-                    myString = (tLocation.Text & myString & myExtension)
+                    myString = tLocation.Text & myString & myExtension
 
                     ' Save path to swApp so it doesn't lose it on saveas
                     swApp.SetCurrentWorkingDirectory(tLocation.Text)
@@ -1058,8 +1052,8 @@ skipLine:
     Private Sub Combo1_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo1.DropDown
         Dim j As Integer, i As Integer, k As Integer
         Dim myTable As String
-        Dim tDB As OleDbConnection, mySt As String
-        Dim myConn As OleDbCommand
+        Dim myConn As OleDbConnection, mySt As String
+        Dim myCommand As OleDbCommand
         Dim myDataReader As OleDbDataReader
 
         i = 0
@@ -1072,17 +1066,17 @@ skipLine:
         ' The list is rebuilt from the database on every drop-down, so entries added at load time
         ' for stored values are discarded.
         myCombo(j).Items.Clear()
-        tDB = New OleDbConnection
-        tDB.ConnectionString = myDatabases(j)
+        myConn = New OleDbConnection
+        myConn.ConnectionString = myDatabases(j)
         Try
-            tDB.Open()
+            myConn.Open()
         Catch ex As Exception
             MsgBox("Error reading database " & myDatabases(j))
             Return
         End Try
         Try
-            myConn = New OleDbCommand
-            myConn.Connection = tDB
+            myCommand = New OleDbCommand
+            myCommand.Connection = myConn
             myTable = myTables(j)
             i = InStr(myTable, "$$")
             If i > 0 Then
@@ -1098,7 +1092,7 @@ skipLine:
                         myTable = Strings.Left(myTable, i - 1) & "?"
                         ' OLE DB binds parameters by position, so the name given here has no
                         ' effect. At most one ? is ever added.
-                        myConn.Parameters.AddWithValue("@value", myCombo(k).Text)
+                        myCommand.Parameters.AddWithValue("@value", myCombo(k).Text)
                         GoTo runQuery
                     End If
                 Next
@@ -1112,8 +1106,8 @@ skipLine:
                 myTable = Strings.Left(myTable, k - 1)
             End If
 runQuery:
-            myConn.CommandText = "SELECT * FROM " & myTable
-            myDataReader = myConn.ExecuteReader
+            myCommand.CommandText = "SELECT * FROM " & myTable
+            myDataReader = myCommand.ExecuteReader
             Do While myDataReader.Read
                 ' For each record populate combo list with one field
                 ' name
@@ -1129,7 +1123,7 @@ runQuery:
         Catch ex As Exception
             MsgBox("Error reading database to populate list for " & myLabel(j).Text & vbCrLf & ex.ToString)
         End Try
-        tDB.Close()
+        myConn.Close()
     End Sub
 
 
@@ -1262,7 +1256,7 @@ runQuery:
         myText(myIndex).Text = Format(myDate(myIndex).Value, myDateFormats(myIndex))
     End Sub
 
-    Private Sub Check1_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkIgnoreConfigs.CheckedChanged
+    Private Sub chkIgnoreConfigs_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkIgnoreConfigs.CheckedChanged
         ' The flag is held outside the form, so it applies for the rest of the session.
         myIgnoreConfigs = chkIgnoreConfigs.Checked
     End Sub
