@@ -52,7 +52,7 @@ Public Class AssemblyEventHandler
     Protected Function ComponentStateChange(ByVal componentModel As Object, Optional ByVal newCompState As Short = swComponentSuppressionState_e.swComponentResolved) As Integer
         Dim model As ModelDoc2 = componentModel
         Dim swState As swComponentSuppressionState_e = newCompState
-        Select Case (swState)
+        Select Case swState
             Case swComponentSuppressionState_e.swComponentResolved, swComponentSuppressionState_e.swComponentFullyResolved
                 If model IsNot Nothing AndAlso Not swAddin.OpenDocumentsTable.Contains(model) Then
                     swAddin.AttachModelDocEventHandler(model)

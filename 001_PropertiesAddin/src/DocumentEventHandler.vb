@@ -56,7 +56,7 @@ Public MustInherit Class DocumentEventHandler
     End Sub
 
     ''' <summary>
-    ''' 001 hooks no model views; called again for documents already known.
+    ''' No model-view events are handled; called again for documents already known.
     ''' </summary>
     Public Sub ConnectModelViews()
     End Sub

@@ -31,7 +31,7 @@ Module PdmWorksHelpers
         ' The last period splits name from extension: "a.b.sldprt" gives folder "a.b_SLDPRT".
         periodLoc = InStrRev(myDoc, ".")
         dotType = UCase(Mid(myDoc, periodLoc + 1))
-        pathStr = PDMPath & "projects\" & myProject & "\" & Left(myDoc, periodLoc - 1) & "_" & dotType & "\"
+        pathStr = pdmPath & "projects\" & myProject & "\" & Left(myDoc, periodLoc - 1) & "_" & dotType & "\"
         pathStr = pathStr & "revisions.pdmw"
         Try
             If Not System.IO.File.Exists(pathStr) Then Exit Sub
@@ -66,7 +66,7 @@ Module PdmWorksHelpers
         If InStr(myDoc, ".") = 0 Then Exit Sub
         periodLoc = InStrRev(myDoc, ".")
         dotType = UCase(Mid(myDoc, periodLoc + 1))
-        pathStr = PDMPath & "projects\" & myProject & "\" & Left(myDoc, periodLoc - 1) & "_" & dotType & "\"
+        pathStr = pdmPath & "projects\" & myProject & "\" & Left(myDoc, periodLoc - 1) & "_" & dotType & "\"
         pathStr = pathStr & "history.pdmw"
         Try
             If Not System.IO.File.Exists(pathStr) Then Exit Sub
@@ -156,7 +156,7 @@ Module PdmWorksHelpers
         If InStr(myDoc, ".") = 0 Then Exit Function
         periodLoc = InStrRev(myDoc, ".")
         dotType = UCase(Mid(myDoc, periodLoc + 1))
-        pathStr = PDMPath & "projects\" & myProject & "\" & Left(myDoc, periodLoc - 1) & "_" & dotType & "\"
+        pathStr = pdmPath & "projects\" & myProject & "\" & Left(myDoc, periodLoc - 1) & "_" & dotType & "\"
         pathStr = pathStr & myRev & "\"
         pathStr = pathStr & "properties.pdmw"
         Try
@@ -219,7 +219,7 @@ Module PdmWorksHelpers
         Dim projectStr() As String
         Dim src As System.IO.StreamReader = Nothing
 
-        pathStr = PdmPath & "pdmrc\projects.pdmw"
+        pathStr = pdmPath & "pdmrc\projects.pdmw"
         ' The description is returned unchanged when the file is missing or no line matches.
         ' Otherwise the last matching line wins.
         GetProjectName = myDesc

@@ -17,7 +17,7 @@ Public Class clsPropertiesAddin
 
     Public ReadOnly Property OpenDocumentsTable() As Hashtable
         Get
-            Return (openDocs)
+            Return openDocs
         End Get
     End Property
 
