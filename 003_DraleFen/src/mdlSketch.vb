@@ -46,9 +46,9 @@ Module mdlSketch
         Dim myDist2 As Double
         Dim myDist As Double
         Dim myArr(1) As Double
-        Dim myMyAngRt As Object = Nothing
-        Dim myMyAngVt As Object = Nothing
-        Dim myMyOrigEndPt As Object = Nothing
+        Dim myRadii As Object = Nothing
+        Dim myLocations As Object = Nothing
+        Dim myParams As Object = Nothing
         Dim myCurve As Curve
         Dim myCurves As New List(Of Curve)
         Dim myModeler As Modeler
@@ -66,7 +66,7 @@ Module mdlSketch
         Dim swSketchMgr As SketchManager
         Dim myLastIsoV As Boolean
         Dim mySketchSeg As SketchSegment
-        Dim myIgnoreSaveStart As Object()
+        Dim myRelPoints As Object()
         Dim mySketchRelMgr As SketchRelationManager
         Dim myFaceCount As Integer
         Dim myFace As Face2
@@ -77,13 +77,13 @@ Module mdlSketch
         Dim myEndPt As SketchPoint
         Dim myStartPt As SketchPoint
         Dim myPrevSketchSeg As SketchSegment
-        Dim myARCStartPt As SketchPoint
+        Dim myPrevPt As SketchPoint
         Dim myPt As clsPoint3d
-        Dim currEd As clsPoint3d
-        Dim prevEd As clsPoint3d
-        Dim currEdge As clsPoint3d
+        Dim myTorusCentre As clsPoint3d
+        Dim myTorusAxis As clsPoint3d
+        Dim myArcStart As clsPoint3d
         Dim myVect1 As clsPoint3d
-        Dim prevEdge As clsPoint3d
+        Dim myArcEnd As clsPoint3d
         Dim myVect2 As clsPoint3d
         Dim myLoops As Loop2
         Dim myCoed As CoEdge
@@ -98,7 +98,7 @@ Module mdlSketch
         Dim myEnd2 As Object
         Dim myIsoStart As Double
         Dim myIsoEnd As Double
-        Dim myIsAddToDB As Boolean
+        Dim myIsClosed As Boolean
         Dim myIsPeriodic As Boolean
         Dim myPoints As New List(Of clsPoint3d)
         Dim myMinRadU As Double
@@ -226,10 +226,10 @@ Module mdlSketch
                                             ' the first line is deleted and redrawn reversed. The
                                             ' chain then runs toward the new line.
                                             If myEdges.Count = 1 Then
-                                                myARCStartPt = myPrevLine.GetStartPoint2
-                                                myPtX = myARCStartPt.X
-                                                myPtY = myARCStartPt.Y
-                                                myPtZ = myARCStartPt.Z
+                                                myPrevPt = myPrevLine.GetStartPoint2
+                                                myPtX = myPrevPt.X
+                                                myPtY = myPrevPt.Y
+                                                myPtZ = myPrevPt.Z
                                                 myEndPt = myPrevLine.GetEndPoint2
                                                 myVX = myEndPt.X
                                                 myVY = myEndPt.Y
@@ -257,9 +257,9 @@ Module mdlSketch
                                             myVX = myEndPt.X
                                             myVY = myEndPt.Y
                                             myVZ = myEndPt.Z
-                                            myARCStartPt = myPrevLine.GetEndPoint2
-                                            myDist1 = Sqrt((myPtX - myARCStartPt.X) ^ 2 + (myPtY - myARCStartPt.Y) ^ 2 + (myPtZ - myARCStartPt.Z) ^ 2)
-                                            myDist2 = Sqrt((myVX - myARCStartPt.X) ^ 2 + (myVY - myARCStartPt.Y) ^ 2 + (myVZ - myARCStartPt.Z) ^ 2)
+                                            myPrevPt = myPrevLine.GetEndPoint2
+                                            myDist1 = Sqrt((myPtX - myPrevPt.X) ^ 2 + (myPtY - myPrevPt.Y) ^ 2 + (myPtZ - myPrevPt.Z) ^ 2)
+                                            myDist2 = Sqrt((myVX - myPrevPt.X) ^ 2 + (myVY - myPrevPt.Y) ^ 2 + (myVZ - myPrevPt.Z) ^ 2)
                                             ' The new line is redrawn reversed when its end is
                                             ' nearer the previous line's end than its start. This
                                             ' keeps every line starting where the chain last
@@ -288,12 +288,11 @@ Module mdlSketch
                                             Part.ClearSelection2(True)
                                             mySketchLine = mySketchSeg
                                             myStartPt = mySketchLine.GetStartPoint2
-                                            ' myARCStartPt holds the previous line's end point
+                                            ' myPrevPt holds the previous line's end point
                                             ' here. Relation code 42 is added between it and the
                                             ' new line's start.
-                                            myIgnoreSaveStart = {myARCStartPt, myStartPt}
-                                            myData = myIgnoreSaveStart
-                                            mySketchRelMgr.AddRelation(myData, 42)
+                                            myRelPoints = {myPrevPt, myStartPt}
+                                            mySketchRelMgr.AddRelation(myRelPoints, 42)
                                         End If
                                         mySketchLine = mySketchSeg
                                         myEdges.Add(mySketchSeg)
@@ -325,51 +324,51 @@ Module mdlSketch
                 ' The first three values of GetCurveParams are the start point of the first
                 ' co-edge of each loop.
                 myData2 = myCoed.GetCurveParams
-                currEdge = New clsPoint3d(myData2(0), myData2(1), myData2(2))
+                myArcStart = New clsPoint3d(myData2(0), myData2(1), myData2(2))
                 myLoops = myData(1)
                 myCoed = myLoops.GetFirstCoEdge
                 myData2 = myCoed.GetCurveParams
-                prevEdge = New clsPoint3d(myData2(0), myData2(1), myData2(2))
+                myArcEnd = New clsPoint3d(myData2(0), myData2(1), myData2(2))
                 ' TorusParams elements 0-2 are the centre and 3-5 the axis. Element 6 is the
                 ' radius the edge points are pushed out to.
                 myData = mySWSurf.TorusParams
-                currEd = New clsPoint3d((myData(0)), myData(1), myData(2))
-                prevEd = New clsPoint3d(myData(3), myData(4), myData(5))
-                prevEd.Normalise()
+                myTorusCentre = New clsPoint3d(myData(0), myData(1), myData(2))
+                myTorusAxis = New clsPoint3d(myData(3), myData(4), myData(5))
+                myTorusAxis.Normalise()
                 myRad = myData(6)
                 ' Each edge point is first moved along the axis into the plane of the centre. It
                 ' is then set at myRad from the centre. With the centre at the origin, the axis
                 ' along z, myRad 50 and edge point (55, 0, 3), the point becomes (55, 0, 0) and
                 ' then (50, 0, 0).
-                myVect1 = currEd - currEdge
-                myDist = prevEd.Dot(myVect1)
-                currEdge += prevEd * myDist
-                myVect2 = currEd - prevEdge
-                myDist = prevEd.Dot(myVect2)
-                prevEdge += prevEd * myDist
-                currEdge -= currEd
-                currEdge.Length = myRad
-                currEdge += currEd
-                prevEdge -= currEd
-                prevEdge.Length = myRad
-                prevEdge += currEd
-                myArrayData(0) = currEd.x
-                myArrayData(1) = currEd.y
-                myArrayData(2) = currEd.z
+                myVect1 = myTorusCentre - myArcStart
+                myDist = myTorusAxis.Dot(myVect1)
+                myArcStart += myTorusAxis * myDist
+                myVect2 = myTorusCentre - myArcEnd
+                myDist = myTorusAxis.Dot(myVect2)
+                myArcEnd += myTorusAxis * myDist
+                myArcStart -= myTorusCentre
+                myArcStart.Length = myRad
+                myArcStart += myTorusCentre
+                myArcEnd -= myTorusCentre
+                myArcEnd.Length = myRad
+                myArcEnd += myTorusCentre
+                myArrayData(0) = myTorusCentre.x
+                myArrayData(1) = myTorusCentre.y
+                myArrayData(2) = myTorusCentre.z
                 myData2 = myArrayData
                 myMathPt = myMathUtil.CreatePoint(myData2)
                 myMathPt = myMathPt.MultiplyTransform(myTrans(myFaceCount))
                 myData2 = myMathPt.ArrayData
-                myArrayData(0) = currEdge.x
-                myArrayData(1) = currEdge.y
-                myArrayData(2) = currEdge.z
+                myArrayData(0) = myArcStart.x
+                myArrayData(1) = myArcStart.y
+                myArrayData(2) = myArcStart.z
                 myData3 = myArrayData
                 myMathPt = myMathUtil.CreatePoint(myData3)
                 myMathPt = myMathPt.MultiplyTransform(myTrans(myFaceCount))
                 myData3 = myMathPt.ArrayData
-                myArrayData(0) = prevEdge.x
-                myArrayData(1) = prevEdge.y
-                myArrayData(2) = prevEdge.z
+                myArrayData(0) = myArcEnd.x
+                myArrayData(1) = myArcEnd.y
+                myArrayData(2) = myArcEnd.z
                 myData4 = myArrayData
                 myMathPt = myMathUtil.CreatePoint(myData4)
                 myMathPt = myMathPt.MultiplyTransform(myTrans(myFaceCount))
@@ -457,7 +456,7 @@ myRemember:
                     ' GetEndParams then gives the parameter range of the trimmed curve, so
                     ' GetLength3 measures only the part inside the face.
                     myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myApproxLength = myCurve.GetLength3(myIsoStart, myIsoEnd)
                 Else
                     ' Without an iso curve, the straight distance between the two evaluated ends
@@ -479,10 +478,10 @@ myRemember:
                 Try
                     ' Boundary curves are taken myTol inside the face limits.
                     myCurve = mySWSurf.MakeIsoCurve2(False, myData3(0) + myTol)
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myArr(0) = myIsoStart
                     myArr(1) = myIsoEnd
-                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myMyAngRt, myMyAngVt, myMyOrigEndPt)
+                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myRadii, myLocations, myParams)
                     myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                     ' The value used is the magnitude of elements 6 to 8 of Evaluate2 with two
                     ' derivatives, taken at the curve's mid parameter.
@@ -490,13 +489,13 @@ myRemember:
                     ' When FindMinimumRadius succeeds and both values are non-zero, the reciprocal
                     ' of its first returned value replaces that magnitude. For example, 0.05
                     ' becomes 20.
-                    If mySketchRel And myMyAngRt IsNot Nothing AndAlso (Not IsSameDbl(myMinRadU, 0, 0) AndAlso Not IsSameDbl(myMyAngRt(0), 0, 0)) Then myMinRadU = 1 / myMyAngRt(0)
+                    If mySketchRel And myRadii IsNot Nothing AndAlso (Not IsSameDbl(myMinRadU, 0, 0) AndAlso Not IsSameDbl(myRadii(0), 0, 0)) Then myMinRadU = 1 / myRadii(0)
                     myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(2), 0, 0)
                     myEnd1 = myCurve.GetClosestPointOn(myEnd1(0), myEnd1(1), myEnd1(2))
                     myEnd2 = mySWSurf.Evaluate(myData3(0), myData3(3), 0, 0)
                     myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                     myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myMinLenU = myCurve.GetLength3(myIsoStart, myIsoEnd)
                 Catch ex As Exception
                     MsgBox(ex.ToString)
@@ -504,19 +503,19 @@ myRemember:
 
                 Try
                     myCurve = mySWSurf.MakeIsoCurve2(False, myData3(1) - myTol)
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myArr(0) = myIsoStart
                     myArr(1) = myIsoEnd
-                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myMyAngRt, myMyAngVt, myMyOrigEndPt)
+                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myRadii, myLocations, myParams)
                     myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                     If UBound(myData2) >= 8 Then myMaxRadU = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
-                    If mySketchRel And myMyAngRt IsNot Nothing AndAlso (Not IsSameDbl(myMaxRadU, 0, 0) AndAlso Not IsSameDbl(myMyAngRt(0), 0, 0)) Then myMaxRadU = 1 / myMyAngRt(0)
+                    If mySketchRel And myRadii IsNot Nothing AndAlso (Not IsSameDbl(myMaxRadU, 0, 0) AndAlso Not IsSameDbl(myRadii(0), 0, 0)) Then myMaxRadU = 1 / myRadii(0)
                     myEnd1 = mySWSurf.Evaluate(myData3(1), myData3(2), 0, 0)
                     myEnd1 = myCurve.GetClosestPointOn(myEnd1(0), myEnd1(1), myEnd1(2))
                     myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(3), 0, 0)
                     myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                     myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myMaxLenU = myCurve.GetLength3(myIsoStart, myIsoEnd)
                 Catch ex As Exception
                     MsgBox(ex.ToString)
@@ -524,19 +523,19 @@ myRemember:
 
                 Try
                     myCurve = mySWSurf.MakeIsoCurve2(True, myData3(2) + myTol)
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myArr(0) = myIsoStart
                     myArr(1) = myIsoEnd
-                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myMyAngRt, myMyAngVt, myMyOrigEndPt)
+                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myRadii, myLocations, myParams)
                     myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                     If UBound(myData2) >= 8 Then myMinRadV = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
-                    If mySketchRel And myMyAngRt IsNot Nothing AndAlso (Not IsSameDbl(myMinRadV, 0, 0) AndAlso Not IsSameDbl(myMyAngRt(0), 0, 0)) Then myMinRadV = 1 / myMyAngRt(0)
+                    If mySketchRel And myRadii IsNot Nothing AndAlso (Not IsSameDbl(myMinRadV, 0, 0) AndAlso Not IsSameDbl(myRadii(0), 0, 0)) Then myMinRadV = 1 / myRadii(0)
                     myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(2), 0, 0)
                     myEnd1 = myCurve.GetClosestPointOn(myEnd1(0), myEnd1(1), myEnd1(2))
                     myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(2), 0, 0)
                     myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                     myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myMinLenV = myCurve.GetLength3(myIsoStart, myIsoEnd)
 
                 Catch ex As Exception
@@ -545,19 +544,19 @@ myRemember:
 
                 Try
                     myCurve = mySWSurf.MakeIsoCurve2(True, myData3(3) - myTol)
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myArr(0) = myIsoStart
                     myArr(1) = myIsoEnd
-                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myMyAngRt, myMyAngVt, myMyOrigEndPt)
+                    mySketchRel = myCurve.FindMinimumRadius(myArr, myNumRadii, myRadii, myLocations, myParams)
                     myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                     If UBound(myData2) >= 8 Then myMaxRadV = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
-                    If mySketchRel And myMyAngRt IsNot Nothing AndAlso (Not IsSameDbl(myMaxRadV, 0, 0) AndAlso Not IsSameDbl(myMyAngRt(0), 0, 0)) Then myMaxRadV = 1 / myMyAngRt(0)
+                    If mySketchRel And myRadii IsNot Nothing AndAlso (Not IsSameDbl(myMaxRadV, 0, 0) AndAlso Not IsSameDbl(myRadii(0), 0, 0)) Then myMaxRadV = 1 / myRadii(0)
                     myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(3), 0, 0)
                     myEnd1 = myCurve.GetClosestPointOn(myEnd1(0), myEnd1(1), myEnd1(2))
                     myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(3), 0, 0)
                     myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                     myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                    mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                     myMaxLenV = myCurve.GetLength3(myIsoStart, myIsoEnd)
 
                 Catch ex As Exception
@@ -609,8 +608,8 @@ myRemember:
                 If myLastIso And myCSplit > 2 * pi - myTol Then myCSplit -= 2 * pi
                 ' Values within 1e-5 of either end are snapped onto it, so the Loop Until test can
                 ' match the end exactly despite rounding.
-                If Abs(myCSplit - myPtX) < 0.00001 Then myCSplit = myPtX
-                If Abs(myCSplit - myPtY) < 0.00001 Then myCSplit = myPtY
+                If Abs(myCSplit - myPtX) < myTol Then myCSplit = myPtX
+                If Abs(myCSplit - myPtY) < myTol Then myCSplit = myPtY
                 ' These tests end the loop once a step overshoots the end. They handle both a
                 ' plain range (end above start) and a wrapped range (start above end), for
                 ' positive and negative steps.
@@ -620,7 +619,7 @@ myRemember:
                 If Not myCurve Is Nothing Then
                     myCurves.Add(myCurve)
                 End If
-            Loop Until Abs(myCSplit - myPtY) < 0.00001
+            Loop Until Abs(myCSplit - myPtY) < myTol
             For i = 0 To myCurves.Count - 1
                 myPoints.Clear()
                 myCurve = myCurves.Item(i)
@@ -636,8 +635,8 @@ myRemember:
                     myCSplit += myUorVStep
                     ' Sampling stops just before the end parameter, so the end point is never
                     ' added. On a closed circle this avoids repeating the start point.
-                    If Abs(myCSplit - myUorVStart) < 0.00001 Then myCSplit = myUorVStart
-                    If Abs(myCSplit - myUorVEnd) < 0.00001 Then
+                    If Abs(myCSplit - myUorVStart) < myTol Then myCSplit = myUorVStart
+                    If Abs(myCSplit - myUorVEnd) < myTol Then
                         Exit Do
                     End If
                     myData = myCurve.Evaluate2(myCSplit, 0)
@@ -645,7 +644,7 @@ myRemember:
                     yValList.Add(myData(1))
                     zValList.Add(myData(2))
                     myPoints.Add(New clsPoint3d(myData(0), myData(1), myData(2)))
-                Loop Until Abs(myCSplit - myUorVEnd) < 0.00001
+                Loop Until Abs(myCSplit - myUorVEnd) < myTol
                 ' At least three samples are needed. Fewer throws ArgumentOutOfRangeException on
                 ' these indices.
                 Dim mp0 As clsPoint3d = myPoints(0)
@@ -705,10 +704,10 @@ myRemember:
                         swSketchMgr.AddToDB = False
                         myIsos2DPts.Clear()
                     Else
-                        Dim gStr As clsStrip
+                        Dim myStrip As clsStrip
                         If myIsos2DPts.Count = 3 Then
-                            gStr = New clsStrip(myIsos2DPts)
-                            If gStr.IsLine Then
+                            myStrip = New clsStrip(myIsos2DPts)
+                            If myStrip.IsLine Then
                                 swSketchMgr.AddToDB = True
                                 swSketchMgr.CreateLine(myIsos2DPts(0).x, myIsos2DPts(0).y, myIsos2DPts(0).z, myIsos2DPts(2).x, myIsos2DPts(2).y, myIsos2DPts(2).z)
                                 swSketchMgr.AddToDB = False
@@ -722,32 +721,32 @@ myRemember:
                             End If
                             myIsos2DPts.Clear()
                         Else
-                            gStr = New clsStrip(myIsos2DPts, 3)
-                            If gStr.IsLine Then
-                                gStr = New clsStrip(myIsos2DPts)
-                                gStr.TruncateToLine()
+                            myStrip = New clsStrip(myIsos2DPts, 3)
+                            If myStrip.IsLine Then
+                                myStrip = New clsStrip(myIsos2DPts)
+                                myStrip.TruncateToLine()
                                 swSketchMgr.AddToDB = True
-                                swSketchMgr.CreateLine(gStr(0).x, gStr(0).y, gStr(0).z,
-                                                       gStr(gStr.Total).x, myIsos2DPts(gStr.Total).y, myIsos2DPts(gStr.Total).z)
+                                swSketchMgr.CreateLine(myStrip(0).x, myStrip(0).y, myStrip(0).z,
+                                                       myStrip(myStrip.Total).x, myIsos2DPts(myStrip.Total).y, myIsos2DPts(myStrip.Total).z)
                                 swSketchMgr.AddToDB = False
-                                If gStr.Count = myIsos2DPts.Count Then
+                                If myStrip.Count = myIsos2DPts.Count Then
                                     myIsos2DPts.Clear()
                                 Else
                                     ' The last point of the consumed run is kept as the first
                                     ' point of the rest, so consecutive segments share an end.
-                                    myIsos2DPts.RemoveRange(0, gStr.Count - 1)
+                                    myIsos2DPts.RemoveRange(0, myStrip.Count - 1)
                                 End If
                             Else
-                                gStr = New clsStrip(myIsos2DPts)
-                                gStr.TruncateToArc()
-                                myPt = gStr.ArcCentre
+                                myStrip = New clsStrip(myIsos2DPts)
+                                myStrip.TruncateToArc()
+                                myPt = myStrip.ArcCentre
                                 swSketchMgr.AddToDB = True
-                                mySketchSeg = swSketchMgr.CreateArc(myPt.x, myPt.y, myPt.z, gStr(0).x, gStr(0).y, gStr(0).z, gStr(gStr.Total).x, myIsos2DPts(gStr.Total).y, myIsos2DPts(gStr.Total).z, 1)
+                                mySketchSeg = swSketchMgr.CreateArc(myPt.x, myPt.y, myPt.z, myStrip(0).x, myStrip(0).y, myStrip(0).z, myStrip(myStrip.Total).x, myIsos2DPts(myStrip.Total).y, myIsos2DPts(myStrip.Total).z, 1)
                                 swSketchMgr.AddToDB = False
-                                If gStr.Count = myIsos2DPts.Count Then
+                                If myStrip.Count = myIsos2DPts.Count Then
                                     myIsos2DPts.Clear()
                                 Else
-                                    myIsos2DPts.RemoveRange(0, gStr.Count - 1)
+                                    myIsos2DPts.RemoveRange(0, myStrip.Count - 1)
                                 End If
                             End If
                         End If
@@ -779,7 +778,7 @@ myRemember:
         Dim myDist2 As Double
         Dim myMinDist As Double
         Dim myOrientationAtEndOfFace As Boolean
-        Dim myTolPoints As New List(Of clsPoint3d)
+        Dim myChainPoints As New List(Of clsPoint3d)
         Dim myLength As Double
         myTotalLength = 0
         For i = 0 To myFaces.Count - 1
@@ -804,7 +803,7 @@ myRemember:
             For j = 0 To myPtsArray.Count - 1
                 If j = i Then Continue For
                 myPt3 = myPtsArray(j)(0)
-                myPt4 = myPtsArray(j)((myPtsArray(j).Count - 1))
+                myPt4 = myPtsArray(j)(myPtsArray(j).Count - 1)
                 myDist = Math.Min(myPt1.Dist(myPt3), myPt1.Dist(myPt4))
                 If myDist < myDist1 Then myDist1 = myDist
                 myDist = Math.Min(myPt2.Dist(myPt3), myPt2.Dist(myPt4))
@@ -834,7 +833,7 @@ myRemember:
             myPt1 = myPtsLists(myPtsLists.Count - 1)(myPtsLists(myPtsLists.Count - 1).Count - 1)
             For i = 0 To myPtsArray.Count - 1
                 myPt2 = myPtsArray(i)(0)
-                myPt3 = myPtsArray(i)((myPtsArray(i).Count - 1))
+                myPt3 = myPtsArray(i)(myPtsArray(i).Count - 1)
                 myDist = myPt1.Dist(myPt2)
                 If myDist < myMinDist Then
                     myMinDist = myDist
@@ -856,9 +855,9 @@ myRemember:
             myPtsArray.RemoveAt(myFCount)
         Loop
         For i = 0 To myPtsLists.Count - 1
-            myTolPoints.AddRange(myPtsLists(i).ToArray)
+            myChainPoints.AddRange(myPtsLists(i).ToArray)
         Next i
-        Return ConvertPointsToDoubles(myTolPoints)
+        Return ConvertPointsToDoubles(myChainPoints)
     End Function
 
 
@@ -909,7 +908,7 @@ myRemember:
         Dim myEnd2 As Object
         Dim myIsoStart As Double
         Dim myIsoEnd As Double
-        Dim myIsAddToDB As Boolean
+        Dim myIsClosed As Boolean
         Dim myIsPeriodic As Boolean
         Dim myNumPts As Integer = 200
         Dim myIsos2DPts As New List(Of clsPoint3d)
@@ -975,7 +974,7 @@ myRemember:
                 myEnd1 = myCurve.GetClosestPointOn(myEnd1(0), myEnd1(1), myEnd1(2))
                 myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                 myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myLength = myCurve.GetLength3(myIsoStart, myIsoEnd)
             Else
                 myLength = Sqrt((myEnd1(0) - myEnd2(0)) ^ 2 + (myEnd1(1) - myEnd2(1)) ^ 2 + (myEnd1(2) - myEnd2(2)) ^ 2)
@@ -994,7 +993,7 @@ myRemember:
                 ' Here boundary curves are taken at the exact face limits without
                 ' FindMinimumRadius. Exceptions are ignored, so a failed measurement stays 0.
                 myCurve = mySWSurf.MakeIsoCurve2(False, myData3(0))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                 If UBound(myData2) >= 8 Then myMinRadU = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
                 myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(2), 0, 0)
@@ -1002,14 +1001,14 @@ myRemember:
                 myEnd2 = mySWSurf.Evaluate(myData3(0), myData3(3), 0, 0)
                 myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                 myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myMinLenU = myCurve.GetLength3(myIsoStart, myIsoEnd)
             Catch ex As Exception
             End Try
 
             Try
                 myCurve = mySWSurf.MakeIsoCurve2(False, myData3(1))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                 If UBound(myData2) >= 8 Then myMaxRadU = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
                 myEnd1 = mySWSurf.Evaluate(myData3(1), myData3(2), 0, 0)
@@ -1017,7 +1016,7 @@ myRemember:
                 myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(3), 0, 0)
                 myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                 myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myMaxLenU = myCurve.GetLength3(myIsoStart, myIsoEnd)
 
             Catch ex As Exception
@@ -1025,7 +1024,7 @@ myRemember:
 
             Try
                 myCurve = mySWSurf.MakeIsoCurve2(True, myData3(2))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                 If UBound(myData2) >= 8 Then myMinRadV = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
                 myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(2), 0, 0)
@@ -1033,7 +1032,7 @@ myRemember:
                 myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(2), 0, 0)
                 myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                 myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myMinLenV = myCurve.GetLength3(myIsoStart, myIsoEnd)
 
             Catch ex As Exception
@@ -1041,7 +1040,7 @@ myRemember:
 
             Try
                 myCurve = mySWSurf.MakeIsoCurve2(True, myData3(3))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myData2 = myCurve.Evaluate2((myIsoStart + myIsoEnd) / 2, 2)
                 If UBound(myData2) >= 8 Then myMaxRadV = Sqrt(myData2(6) ^ 2 + myData2(7) ^ 2 + myData2(8) ^ 2)
                 myEnd1 = mySWSurf.Evaluate(myData3(0), myData3(3), 0, 0)
@@ -1049,7 +1048,7 @@ myRemember:
                 myEnd2 = mySWSurf.Evaluate(myData3(1), myData3(3), 0, 0)
                 myEnd2 = myCurve.GetClosestPointOn(myEnd2(0), myEnd2(1), myEnd2(2))
                 myCurve = myCurve.CreateTrimmedCurve2(myEnd1(0), myEnd1(1), myEnd1(2), myEnd2(0), myEnd2(1), myEnd2(2))
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myMaxLenV = myCurve.GetLength3(myIsoStart, myIsoEnd)
 
             Catch ex As Exception
@@ -1094,8 +1093,8 @@ myRemember:
         myCSplit -= myUorVStep
         Do
             myCSplit += myUorVStep
-            If Abs(myCSplit - myUorVStart) < 0.00001 Then myCSplit = myUorVStart
-            If Abs(myCSplit - myUorVEnd) < 0.00001 Then myCSplit = myUorVEnd
+            If Abs(myCSplit - myUorVStart) < myTol Then myCSplit = myUorVStart
+            If Abs(myCSplit - myUorVEnd) < myTol Then myCSplit = myUorVEnd
             myCurve = mySWSurf.MakeIsoCurve(myLastIsoV, myCSplit)
             If myCurve Is Nothing Then
                 ' Continue Do still evaluates the Loop Until test, so a missing curve at the end
@@ -1106,10 +1105,10 @@ myRemember:
             ' Circumference divided by pi gives the diameter. An iso curve of length 0.0628 gives
             ' 0.02. Only the first iso curve is measured.
             If IsSameDbl(myDiameter, 0, 0) Then
-                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsAddToDB, myIsPeriodic)
+                mySketchRel = myCurve.GetEndParams(myIsoStart, myIsoEnd, myIsClosed, myIsPeriodic)
                 myDiameter = myCurve.GetLength3(myIsoStart, myIsoEnd) / pi
             End If
-        Loop Until Abs(myCSplit - myUorVEnd) < 0.00001
+        Loop Until Abs(myCSplit - myUorVEnd) < myTol
         For i = 0 To myCurves.Count - 1
             myIsos2DPts.Clear()
             myCurve = myCurves.Item(i)
@@ -1123,8 +1122,8 @@ myRemember:
             myCSplit -= myUorVStep
             Do
                 myCSplit += myUorVStep
-                If Abs(myCSplit - myUorVStart) < 0.00001 Then myCSplit = myUorVStart
-                If Abs(myCSplit - myUorVEnd) < 0.00001 Then
+                If Abs(myCSplit - myUorVStart) < myTol Then myCSplit = myUorVStart
+                If Abs(myCSplit - myUorVEnd) < myTol Then
                     Exit Do
                 End If
                 myData = myCurve.Evaluate2(myCSplit, 0)
@@ -1132,7 +1131,7 @@ myRemember:
                 yValList.Add(myData(1))
                 zValList.Add(myData(2))
                 myIsos2DPts.Add(New clsPoint3d(myData(0), myData(1), myData(2)))
-            Loop Until Abs(myCSplit - myUorVEnd) < 0.00001
+            Loop Until Abs(myCSplit - myUorVEnd) < myTol
             Dim mp0 As clsPoint3d = myIsos2DPts(0)
             Dim mp1 As clsPoint3d = myIsos2DPts(myIsos2DPts.Count / 3)
             Dim mp2 As clsPoint3d = myIsos2DPts(2 * CInt(myIsos2DPts.Count / 3))
