@@ -20,7 +20,7 @@ Module mdlIntersection
         Dim i, j, iFound, k As Integer
         Dim myCurPt, myNextPt, myStartPt3d, myEndPt3d As clsPoint3d
         Dim boolFoundStartPt, boolFoundEndPt As Boolean
-        Dim boolPrevLine() As Boolean = Nothing
+        Dim boolReversed() As Boolean = Nothing
         Dim myLine1, myLine2 As clsLine3d
         Dim strFile As String
         Dim swStream As System.IO.StreamWriter
@@ -78,9 +78,9 @@ Module mdlIntersection
             Exit Sub
         End If
 
-        ' boolPrevLine(i) is True when segment i is walked from its end point back to its start
+        ' boolReversed(i) is True when segment i is walked from its end point back to its start
         ' point.
-        ReDim boolPrevLine(k)
+        ReDim boolReversed(k)
 
         'Find a line to start the chain from: a line with a free end, else the first line
         iFound = -1 'Store start position
@@ -134,9 +134,9 @@ Module mdlIntersection
                     'Check for start or end of sketch
                     If Not boolFoundStartPt Then
                         myCurPt = myNextPt.Copy
-                        boolPrevLine(0) = False
+                        boolReversed(0) = False
                     Else
-                        boolPrevLine(0) = True
+                        boolReversed(0) = True
                     End If
                     GoTo L2 'Found acceptable line so carry on to find rest of the segments
                 End If
@@ -160,7 +160,7 @@ Module mdlIntersection
         End If
         myCurPt = New clsPoint3d(myEndPt.X, myEndPt.Y, myEndPt.Z)
         ' In the fallback the chain starts at the line's start point and runs forward.
-        boolPrevLine(0) = False
+        boolReversed(0) = False
 
 L2:
         'Switch arrays around so that selected segment is first
@@ -192,12 +192,12 @@ L2:
                 If myCurPt = myStartPt3d Then '==> success with case 2
                     iFound = j
                     myNextPt = New clsPoint3d(myEndPt.X, myEndPt.Y, myEndPt.Z)
-                    boolPrevLine(i) = False
+                    boolReversed(i) = False
                     Exit For
                 ElseIf myCurPt = myEndPt3d Then '==> success with case 3
                     iFound = j
                     myNextPt = New clsPoint3d(myStartPt.X, myStartPt.Y, myStartPt.Z)
-                    boolPrevLine(i) = True
+                    boolReversed(i) = True
                     Exit For
                 End If
 
@@ -230,7 +230,7 @@ L2:
         mySeg = myObj(0)
 
         'Write the start point of the chain
-        If Not boolPrevLine(0) Then
+        If Not boolReversed(0) Then
             If mySeg.GetType = swSketchSegments_e.swSketchLINE Then
                 myLineSeg = mySeg
                 myStartPt = myLineSeg.GetStartPoint2
@@ -269,7 +269,7 @@ L2:
                 myEndPt3d = New clsPoint3d(myEndPt.X, myEndPt.Y, myEndPt.Z)
                 myLine1 = New clsLine3d(myStartPt3d, myEndPt3d)
                 ' Reversing makes X2, Y2, Z2 the end that touches the next segment in the chain.
-                If boolPrevLine(i) Then myLine1.Reverse()
+                If boolReversed(i) Then myLine1.Reverse()
                 'if myObj(i+1) is a line
                 mySeg = myObj(i + 1)
                 If mySeg.GetType = swSketchSegments_e.swSketchLINE Then
@@ -303,7 +303,7 @@ L2:
         mySeg = myObj(k)
         ' The last point is the far end of segment k, which is its start point when that segment
         ' is walked in reverse.
-        If boolPrevLine(k) Then
+        If boolReversed(k) Then
             If mySeg.GetType = swSketchSegments_e.swSketchLINE Then
                 myLineSeg = mySeg
                 myStartPt = myLineSeg.GetStartPoint2
@@ -337,19 +337,19 @@ L2:
     Private Function TransformPoint(ByVal myTran As MathTransform, ByVal p1 As clsPoint3d) As clsPoint3d
 
         Dim myPoint As MathPoint
-        Dim paramEnd As Object
+        Dim myArrayData As Object
 
         'Create a math point and transform it
-        paramEnd = p1.SafeArray2
-        myPoint = myMathUtil.CreatePoint(paramEnd)
+        myArrayData = p1.SafeArray2
+        myPoint = myMathUtil.CreatePoint(myArrayData)
 
         'transform the point with the matrix (don't leave the transformation blank, even if no transformation occurs)
         myPoint = myPoint.MultiplyTransform(myTran)
 
-        paramEnd = myPoint.ArrayData
+        myArrayData = myPoint.ArrayData
 
         'read the transformed point into the output node
-        TransformPoint = New clsPoint3d(paramEnd(0), paramEnd(1), paramEnd(2))
+        TransformPoint = New clsPoint3d(myArrayData(0), myArrayData(1), myArrayData(2))
 
     End Function
 
