@@ -29,12 +29,12 @@ Module mdlSolidWorks
         Dim myEdge As Edge
         Dim myVertex As Vertex
         Dim myArray(2) As Double
-        Dim SketchSegment As SketchSegment
-        Dim SketchPoint As SketchPoint
-        Dim SketchPoint2 As SketchPoint
+        Dim mySketchSeg As SketchSegment
+        Dim myStartPt As SketchPoint
+        Dim myEndPt As SketchPoint
         Dim tPt1, tPt2 As Object
         Dim tMathTransform As MathTransform
-        Dim MathPoint2 As MathPoint
+        Dim myMathPt As MathPoint
 
 
         ' Part and selMgr are refreshed from the active document on every call. Nothing is
@@ -53,13 +53,13 @@ Module mdlSolidWorks
             tPt2 = myVertex.GetPoint
         Else
             ' Any other selection is taken as a sketch segment; one that is not gives Nothing.
-            SketchSegment = TryCast(selMgr.GetSelectedObject6(i, -1), SketchSegment)
-            If SketchSegment Is Nothing Then Exit Function
-            SketchPoint = CObj(SketchSegment).GetStartPoint2
-            SketchPoint2 = CObj(SketchSegment).GetEndPoint2
+            mySketchSeg = TryCast(selMgr.GetSelectedObject6(i, -1), SketchSegment)
+            If mySketchSeg Is Nothing Then Exit Function
+            myStartPt = CObj(mySketchSeg).GetStartPoint2
+            myEndPt = CObj(mySketchSeg).GetEndPoint2
 
             Dim mySketch As Sketch
-            mySketch = SketchSegment.GetSketch
+            mySketch = mySketchSeg.GetSketch
             'need to convert this point on sketch into model coordinates
             tMathTransform = mySketch.ModelToSketchTransform
             ' ModelToSketchTransform maps model space to sketch space, so its inverse takes the
@@ -67,23 +67,23 @@ Module mdlSolidWorks
             ' returns.
             tMathTransform = tMathTransform.Inverse
 
-            myArray(0) = SketchPoint.X
-            myArray(1) = SketchPoint.Y
-            myArray(2) = SketchPoint.Z
+            myArray(0) = myStartPt.X
+            myArray(1) = myStartPt.Y
+            myArray(2) = myStartPt.Z
             tPt1 = myArray
-            MathPoint2 = myMathUtil.CreatePoint(tPt1)
-            MathPoint2 = MathPoint2.MultiplyTransform(tMathTransform)
-            tPt1 = MathPoint2.ArrayData
+            myMathPt = myMathUtil.CreatePoint(tPt1)
+            myMathPt = myMathPt.MultiplyTransform(tMathTransform)
+            tPt1 = myMathPt.ArrayData
 
             ' tPt1 was already replaced by the transformed ArrayData, so refilling myArray here
             ' leaves the first point unchanged.
-            myArray(0) = SketchPoint2.X
-            myArray(1) = SketchPoint2.Y
-            myArray(2) = SketchPoint2.Z
+            myArray(0) = myEndPt.X
+            myArray(1) = myEndPt.Y
+            myArray(2) = myEndPt.Z
             tPt2 = myArray
-            MathPoint2 = myMathUtil.CreatePoint(tPt2)
-            MathPoint2 = MathPoint2.MultiplyTransform(tMathTransform)
-            tPt2 = MathPoint2.ArrayData
+            myMathPt = myMathUtil.CreatePoint(tPt2)
+            myMathPt = myMathPt.MultiplyTransform(tMathTransform)
+            tPt2 = myMathPt.ArrayData
 
         End If
 
