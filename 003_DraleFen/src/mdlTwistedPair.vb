@@ -154,8 +154,8 @@ Module mdlTwistedPair
         End If
 
         'Find the end faces from the twisted pair sweep.
-        Dim myBodies = myPlaneFeat.GetFaces
-        If myBodies Is Nothing Then
+        Dim myFaces = myPlaneFeat.GetFaces
+        If myFaces Is Nothing Then
             MsgBox("Error creating twisted pair sweep feature.")
             Return
         End If
@@ -167,10 +167,10 @@ Module mdlTwistedPair
         'Find the largest face (main end sweep face).
         Dim myMaxFace As Integer = 0
         Dim myMaxArea As Double = 0
-        Dim myBody As Face2
-        For i = 0 To UBound(myBodies)
-            myBody = myBodies(i)
-            Dim myCalcArea As Double = myBody.GetArea
+        Dim myFace As Face2
+        For i = 0 To UBound(myFaces)
+            myFace = myFaces(i)
+            Dim myCalcArea As Double = myFace.GetArea
             If myCalcArea > myMaxArea Then
                 myMaxFace = i
                 myMaxArea = myCalcArea
@@ -179,13 +179,13 @@ Module mdlTwistedPair
 
         'Get the opposite end face (end sweep face).
         'Get the middle face (main sweep face).
-        For i = 0 To UBound(myBodies)
+        For i = 0 To UBound(myFaces)
             If i <> myMaxFace And myStartFace Is Nothing Then
-                myStartFace = myBodies(i)
+                myStartFace = myFaces(i)
             ElseIf i <> myMaxFace Then
-                myEndFace = myBodies(i)
+                myEndFace = myFaces(i)
             Else
-                myMidFace = myBodies(i)
+                myMidFace = myFaces(i)
             End If
         Next
 
@@ -263,10 +263,10 @@ Module mdlTwistedPair
 
             If iClosest = 0 Then
                 myPoint3d = New clsPoint3d(mySplineArray(0), mySplineArray(1), mySplineArray(2))
-                myBody = myStartFace
+                myFace = myStartFace
             ElseIf iClosest = 1 Then
                 myPoint3d = New clsPoint3d(mySplineArray(0), mySplineArray(1), mySplineArray(2))
-                myBody = myStartFace
+                myFace = myStartFace
                 ' Inserting each triple at positions 0, 1, 2 pushes it to the front. This reverses
                 ' the point order but keeps x, y, z order inside each point: A, B, C becomes C, B,
                 ' A.
@@ -288,10 +288,10 @@ Module mdlTwistedPair
                 mySplineArray2.Clear()
                 mySplineArray2.AddRange(myOppArray.ToArray)
                 myOppArray.Clear()
-                myBody = myEndFace
+                myFace = myEndFace
             Else
                 myPoint3d = New clsPoint3d(mySplineArray(mySplineArray.Count - 3), mySplineArray(mySplineArray.Count - 2), mySplineArray(mySplineArray.Count - 1))
-                myBody = myEndFace
+                myFace = myEndFace
             End If
 
             ' Counts are always multiples of 3, so the division is exact.
@@ -319,8 +319,8 @@ Module mdlTwistedPair
             myModelDoc.GraphicsRedraw2()
 
             myModelDoc.Insert3DSketch2(True)
-            ' myBody is the cap face that the extension starts from.
-            ProcessSpline2(mySplineSeg2, myModelDoc, myBody)
+            ' myFace is the cap face that the extension starts from.
+            ProcessSpline2(mySplineSeg2, myModelDoc, myFace)
         End If
 
         'Process the surface along the end face exposed by the extrude cut.
@@ -328,7 +328,7 @@ Module mdlTwistedPair
 
             Dim myFeature As Feature = myEndFaces(0).GetFeature
 
-            If myMaterial Is Nothing Then myMaterial = myFeature.GetMaterialPropertyValues2(CInt(swInConfigurationOpts_e.swThisConfiguration), Nothing)
+            If myMaterial Is Nothing Then myMaterial = myFeature.GetMaterialPropertyValues2(swInConfigurationOpts_e.swThisConfiguration, Nothing)
 
             myTransArray.Clear()
             For Each face As Face2 In myEndFaces
@@ -373,10 +373,10 @@ Module mdlTwistedPair
 
             If iClosest = 0 Then
                 myPoint3d = New clsPoint3d(mySplineArray(0), mySplineArray(1), mySplineArray(2))
-                myBody = myStartFace
+                myFace = myStartFace
             ElseIf iClosest = 1 Then
                 myPoint3d = New clsPoint3d(mySplineArray(0), mySplineArray(1), mySplineArray(2))
-                myBody = myStartFace
+                myFace = myStartFace
                 For i = 0 To mySplineArray2.Count - 3 Step 3
                     myOppArray.Insert(0, mySplineArray2(i))
                     myOppArray.Insert(1, mySplineArray2(i + 1))
@@ -395,10 +395,10 @@ Module mdlTwistedPair
                 mySplineArray2.Clear()
                 mySplineArray2.AddRange(myOppArray.ToArray)
                 myOppArray.Clear()
-                myBody = myEndFace
+                myFace = myEndFace
             Else
                 myPoint3d = New clsPoint3d(mySplineArray(mySplineArray.Count - 3), mySplineArray(mySplineArray.Count - 2), mySplineArray(mySplineArray.Count - 1))
-                myBody = myEndFace
+                myFace = myEndFace
             End If
 
             Dim myNumberPoints As Integer = mySplineArray2.Count / 3
@@ -421,7 +421,7 @@ Module mdlTwistedPair
             myModelDoc.GraphicsRedraw2()
 
             myModelDoc.Insert3DSketch2(True)
-            ProcessSpline2(mySplineSeg2, myModelDoc, myBody)
+            ProcessSpline2(mySplineSeg2, myModelDoc, myFace)
         End If
 
         ' The Length property written next stores metres multiplied by 1000.
@@ -500,7 +500,7 @@ Module mdlTwistedPair
         Dim myRefPlaneTemp1, myRefPlaneTemp2 As RefPlane
 
         myFeatMgr = myDoc.FeatureManager
-        myRefPlaneTemp1 = myFeatMgr.InsertRefPlane(2, 0, 4, 0, 0, 0)
+        myRefPlaneTemp1 = myFeatMgr.InsertRefPlane(2, 0, swRefPlaneReferenceConstraints_e.swRefPlaneReferenceConstraint_Coincident, 0, 0, 0)
         myPlaneFeat = myRefPlaneTemp1
         myPlaneFeat.Select2(False, 0)
         myDoc.SketchManager.InsertSketch(True)
@@ -509,14 +509,14 @@ Module mdlTwistedPair
         'Draw a centreline at the start point.
         mySketchMgr.AddToDB = True
         ' This centreline is the axis the angled second plane is rotated about.
-        Dim circleSeg As SketchSegment = mySketchMgr.CreateCenterLine(0, 0, 0, 0.1, 0, 0)
+        Dim axisLineSeg As SketchSegment = mySketchMgr.CreateCenterLine(0, 0, 0, 0.1, 0, 0)
         mySketchMgr.AddToDB = False
         myDoc.ClearSelection2(True)
 
         myDoc.SketchManager.InsertSketch(True)
         myPlaneFeat.Select2(False, 0)
         mySelectData.Mark = 1
-        circleSeg.Select4(True, mySelectData)
+        axisLineSeg.Select4(True, mySelectData)
         ' isOffset flips both the angled plane and the side of the circle, so strands built with
         ' opposite offsets start on opposite sides of the path.
         If isOffset = False Then
@@ -552,14 +552,14 @@ Module mdlTwistedPair
         myDoc.ClearSelection2(True)
 
         'Create path and profile sketches.
-        Dim pathSketch As Feature = mySketch
+        Dim profileSketch As Feature = mySketch
         myDoc.SketchManager.InsertSketch(True)
-        Dim mySketchB As Feature = mySeg.GetSketch
+        Dim pathSketch As Feature = mySeg.GetSketch
         myDoc.ClearSelection2(True)
 
         'Select the profile then guide for sweeping.
-        pathSketch.Select2(False, 1)
-        mySketchB.Select2(True, 4)
+        profileSketch.Select2(False, 1)
+        pathSketch.Select2(True, 4)
 
         'Sweep.
         Dim myFeature As Feature
@@ -589,7 +589,7 @@ Module mdlTwistedPair
         mySketchMgr.InsertSketch(True)
         Dim mySketch As Sketch
         mySketch = myDoc.GetActiveSketch2
-        Dim pathSketch As Feature = mySketch
+        Dim profileSketch As Feature = mySketch
         myEnt = myFace
         ' The face is selected again because the sketch insert changed the selection, and
         ' SketchUseEdge2 converts the selected face's edges.
@@ -597,9 +597,9 @@ Module mdlTwistedPair
         mySketchMgr.SketchUseEdge2(False)
         myDoc.ClearSelection2(True)
         mySketchMgr.InsertSketch(True)
-        Dim mySketchB As Feature = mySeg.GetSketch
-        pathSketch.Select2(False, 1)
-        mySketchB.Select2(True, 4)
+        Dim pathSketch As Feature = mySeg.GetSketch
+        profileSketch.Select2(False, 1)
+        pathSketch.Select2(True, 4)
 
         'Sweep.
         Dim myFeature As Feature
@@ -634,9 +634,9 @@ Module mdlTwistedPair
         'Need to confirm curve direction.
         'Get range of curve.
         Dim hasEndParams As Boolean
+        Dim isClosed As Boolean
         Dim isPeriodic As Boolean
-        Dim hasEndPts As Boolean
-        hasEndParams = myCurve.GetEndParams(myStart, myEnd, isPeriodic, hasEndPts)
+        hasEndParams = myCurve.GetEndParams(myStart, myEnd, isClosed, isPeriodic)
 
         'Find the closest point to the start of the curve spline point.
         Dim myPt As Object
@@ -699,10 +699,10 @@ Module mdlTwistedPair
                 ' After 100 tries the correction is damped by (ctr - 90) / 10: a divisor of 1 at
                 ' 100 tries and 10 at 190 tries.
                 If ctr < 100 Then
-                    k -= ((k - myStart) * myNewLength / myLength)
+                    k -= (k - myStart) * myNewLength / myLength
                 ElseIf ctr < 2000 Then
                     'Reduce the step if it hasn't yet found suitable point.
-                    k -= ((k - myStart) * myNewLength / (myLength * ((ctr - 90) / 10)))
+                    k -= (k - myStart) * myNewLength / (myLength * ((ctr - 90) / 10))
                 Else
                     'Go back to the closest length.
                     k = myClosestK
