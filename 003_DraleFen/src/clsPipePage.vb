@@ -1,5 +1,5 @@
 Imports SolidWorks.Interop.sldworks
-Imports seConst = SolidWorks.Interop.swconst
+Imports swConst = SolidWorks.Interop.swconst
 ''' <summary>
 ''' Property manager page for choosing faces and the arc/spline option. The handler keeps a
 ''' back-reference so its callbacks can reach this page.
@@ -22,25 +22,25 @@ Public Class clsPipePage
         Dim alignment As Integer
         Dim options As Integer
         isReady = False
-        controlType = 3
+        options = swConst.swPropertyManagerPageOptions_e.swPropertyManagerOptions_OkayButton Or swConst.swPropertyManagerPageOptions_e.swPropertyManagerOptions_CancelButton
         myHandler = New clsPropManager
         myHandler.myPipePage = Me
-        myPage = swApp.CreatePropertyManagerPage("Pipe Centreline", controlType, myHandler, 0)
-        options = seConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded +
-                  seConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Visible
+        myPage = swApp.CreatePropertyManagerPage("Pipe Centreline", options, myHandler, 0)
+        options = swConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded +
+                  swConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Visible
         myGroup1 = myPage.AddGroupBox(myPipeGroupID, "Selections", options)
 
-        controlType = seConst.swPropertyManagerPageControlType_e.swControlType_Selectionbox
+        controlType = swConst.swPropertyManagerPageControlType_e.swControlType_Selectionbox
         alignment = 0
         ' These option flags are reused unchanged for the checkbox below.
-        options = seConst.swAddControlOptions_e.swControlOptions_Visible +
-                  seConst.swAddControlOptions_e.swControlOptions_Enabled
+        options = swConst.swAddControlOptions_e.swControlOptions_Visible +
+                  swConst.swAddControlOptions_e.swControlOptions_Enabled
 
         mySelBox = myGroup1.AddControl(myPipeSelID, controlType, "Faces to process", alignment, options, "Pick one or more faces to create centrelines along.")
         If Not mySelBox Is Nothing Then
             ' A one-element filter limits the box to faces only.
             Dim faceTypes(0) As Integer
-            faceTypes(0) = seConst.swSelectType_e.swSelFACES
+            faceTypes(0) = swConst.swSelectType_e.swSelFACES
             mySelBox.SetSelectionFilters(faceTypes)
             mySelBox.SingleEntityOnly = False
             myCtrl = mySelBox
@@ -48,7 +48,7 @@ Public Class clsPipePage
             mySelBox.Height = mySelBox.Height * 5
         End If
 
-        controlType = seConst.swPropertyManagerPageControlType_e.swControlType_Checkbox
+        controlType = swConst.swPropertyManagerPageControlType_e.swControlType_Checkbox
         alignment = 0
 
         myUseArcsBox = myGroup1.AddControl(myPipeUseArcsID, controlType, "Use Arcs instead of Splines", alignment, options, "Use Arcs instead of Splines.")

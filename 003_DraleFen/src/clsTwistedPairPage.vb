@@ -20,9 +20,9 @@ Public Class clsTwistedPairPage
     Public myRadiusBox As PropertyManagerPageNumberbox
     Public myLengthBox As PropertyManagerPageNumberbox
 
-    Private mySel1 As New List(Of Face2)
-    Private mySelFaces As New List(Of Face2)
-    Private mySel2 As New List(Of Face2)
+    Private myStartFaces As New List(Of Face2)
+    Private myMainFaces As New List(Of Face2)
+    Private myEndFaces As New List(Of Face2)
     Private myOffset As Boolean = False
     Private myHideCable As Boolean = False
     Private myDiameter As Double
@@ -158,43 +158,43 @@ Public Class clsTwistedPairPage
     End Sub
 
     ''' <summary>
-    ''' Returns False only when no main face is picked; mySel1 is already rebuilt by then, while
-    ''' mySel2, the flags and the sizes keep their earlier values.
+    ''' Returns False only when no main face is picked; myStartFaces is already rebuilt by then, while
+    ''' myEndFaces, the flags and the sizes keep their earlier values.
     ''' </summary>
     Public Function CheckValues() As Boolean
         Dim i As Integer
-        mySel1.Clear()
+        myStartFaces.Clear()
         For i = 1 To mySelSegBox1.ItemCount
             ' The loop counts from 1, but SelectionIndex takes a zero-based position.
-            mySel1.Add(CType(selMgr.GetSelectedObject6(mySelSegBox1.SelectionIndex(i - 1), -1), Face2))
+            myStartFaces.Add(CType(selMgr.GetSelectedObject6(mySelSegBox1.SelectionIndex(i - 1), -1), Face2))
         Next
 
-        mySelFaces.Clear()
+        myMainFaces.Clear()
         If mySelFaceBox.ItemCount = 0 Then
             Return False
         Else
 
             For i = 1 To mySelFaceBox.ItemCount
-                mySelFaces.Add(CType(selMgr.GetSelectedObject6(mySelFaceBox.SelectionIndex(i - 1), -1), Face2))
+                myMainFaces.Add(CType(selMgr.GetSelectedObject6(mySelFaceBox.SelectionIndex(i - 1), -1), Face2))
             Next
         End If
 
-        mySel2.Clear()
+        myEndFaces.Clear()
         For i = 1 To mySelSegBox2.ItemCount
-            mySel2.Add(CType(selMgr.GetSelectedObject6(mySelSegBox2.SelectionIndex(i - 1), -1), Face2))
+            myEndFaces.Add(CType(selMgr.GetSelectedObject6(mySelSegBox2.SelectionIndex(i - 1), -1), Face2))
         Next
 
         myOffset = myOffsetBox.Checked
         myHideCable = myHideCableBox.Checked
 
-        myDiameter = CDbl(myDiameterBox.Value)
-        myRadius = CDbl(myRadiusBox.Value)
-        myLength = CDbl(myLengthBox.Value)
+        myDiameter = myDiameterBox.Value
+        myRadius = myRadiusBox.Value
+        myLength = myLengthBox.Value
         Return True
     End Function
 
     ''' <summary>
-    ''' Only the first start face is measured. Its lineLength sets the pair diameter and half of it
+    ''' Only the first start face is measured. Its diameter sets the pair diameter and half of it
     ''' the wire box, e.g. 6 mm gives 6 mm and 3 mm; a zero length leaves both boxes alone.
     ''' </summary>
     Public Function SelectFace1() As Boolean
@@ -202,13 +202,13 @@ Public Class clsTwistedPairPage
         If mySelSegBox1.ItemCount >= 1 Then
             Dim myFace As Face2 = selMgr.GetSelectedObject6(mySelSegBox1.SelectionIndex(0), -1)
             Dim tmpXform As MathTransform = myMathUtil.CreateTransform(Nothing)
-            Dim aveRadius As Double
-            Dim lineLength As Double
-            GetSplinePointsAlongSweptSurface(myFace, tmpXform, aveRadius, True, lineLength, True)
+            Dim pathLength As Double
+            Dim faceDiameter As Double
+            GetSplinePointsAlongSweptSurface(myFace, tmpXform, pathLength, True, faceDiameter, True)
 
-            If Not IsSameDbl(lineLength, 0, 0) Then
-                myRadiusBox.Value = lineLength / 2
-                myDiameterBox.Value = lineLength
+            If Not IsSameDbl(faceDiameter, 0, 0) Then
+                myRadiusBox.Value = faceDiameter / 2
+                myDiameterBox.Value = faceDiameter
             End If
         End If
         Return True
@@ -238,7 +238,7 @@ Public Class clsTwistedPairPage
         Next
 
         If Not IsSameDbl(totalLength, 0, 0) Then
-            lineLength = CDbl(myLengthBox.Value)
+            lineLength = myLengthBox.Value
             ' Example: total 2 m and twist 10 mm give 200 turns, capped to 100, so segLimit is 20
             ' mm and the box is raised to it.
             numSegs = CInt(Math.Min(100, totalLength / lineLength))
@@ -247,22 +247,22 @@ Public Class clsTwistedPairPage
             ' lineLength still holds the value read above, so each later check compares against
             ' that, not a value just written to the box.
             If lineLength < segLimit Then
-                myLengthBox.Value = CDbl(segLimit)
+                myLengthBox.Value = segLimit
             End If
 
             If lineLength > totalLength Then
-                myLengthBox.Value = CDbl(totalLength)
+                myLengthBox.Value = totalLength
             End If
 
             ' Lower bound for the new range: a total of 2 m gives 20 mm.
             segLength = totalLength / 100
 
             If lineLength < segLength Then
-                myLengthBox.Value = CDbl(segLength)
+                myLengthBox.Value = segLength
             End If
 
             If lineLength > totalLength Then
-                myLengthBox.Value = CDbl(totalLength)
+                myLengthBox.Value = totalLength
             End If
 
             ' Replaces the fixed range from Init with one tied to the selected faces.
@@ -284,7 +284,7 @@ Public Class clsTwistedPairPage
     ''' first.
     ''' </summary>
     Public Sub PressOK()
-        CreateTwistedPair(mySel1, mySelFaces, mySel2, myOffset, myDiameter, myRadius, myLength, myHideCable)
+        CreateTwistedPair(myStartFaces, myMainFaces, myEndFaces, myOffset, myDiameter, myRadius, myLength, myHideCable)
 
     End Sub
 
