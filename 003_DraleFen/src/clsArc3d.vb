@@ -341,7 +341,7 @@ Public Class clsArc3d
 
     Public Function TangentAtPoint(p1 As clsPoint3d) As clsPoint3d
         Dim Tangent As clsPoint3d
-        Dim Dx As Double, dy As Double, D As Double
+        Dim Dx As Double, Dy As Double, D As Double
         Dy = -(p1.y - Centre.y)
         Dx = (p1.x - Centre.x)
         ' D is 0 when p1 is at the centre; the tangent is then NaN.

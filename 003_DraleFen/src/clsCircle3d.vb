@@ -48,7 +48,7 @@ Public Class clsCircle3d
 
     Public Function Tangent(a As Double) As clsPoint3d
         Dim pt1 As clsPoint3d = Point(a)
-        Dim Dx As Double, dy As Double, D As Double
+        Dim Dx As Double, Dy As Double, D As Double
         Dy = -(pt1.y - Centre.y)
         Dx = (pt1.x - Centre.x)
         D = Math.Sqrt(Dy ^ 2 + Dx ^ 2)
@@ -59,7 +59,7 @@ Public Class clsCircle3d
 
     Public Function TangentLine(a As Double) As clsLine3d
         Dim pt1 As clsPoint3d = Point(a)
-        Dim Dx As Double, dy As Double, D As Double
+        Dim Dx As Double, Dy As Double, D As Double
         Dy = -(pt1.y - Centre.y)
         Dx = (pt1.x - Centre.x)
         D = Math.Sqrt(Dy ^ 2 + Dx ^ 2)
