@@ -34,13 +34,13 @@ Imports DraleFen.mdlSolidWorks
 
   Public ReadOnly Property CmdMgr() As ICommandManager
     Get
-      Return (iCmdMgr)
+      Return iCmdMgr
     End Get
   End Property
 
   Public ReadOnly Property OpenDocumentsTable() As Hashtable
     Get
-      Return (openDocs)
+      Return openDocs
     End Get
   End Property
 
@@ -196,7 +196,7 @@ Imports DraleFen.mdlSolidWorks
   Public Sub AddCommandMgr()
 
     Dim iCmdGroup As ICommandGroup
-    Dim myVS As Assembly
+    Dim myAssembly As Assembly
 
 
     Dim cmdIndexList As New List(Of Integer)
@@ -211,12 +211,12 @@ Imports DraleFen.mdlSolidWorks
     If Not myEnableTP And Not myEnablePipe And Not myEnableSweep And Not myEnablePropertiesAddin Then Exit Sub
 
 
-    Dim myModuleID(1) As Integer
+    Dim myDocTypes(1) As Integer
 
-    myModuleID(0) = 1
-    myModuleID(1) = 2
+    myDocTypes(0) = swDocumentTypes_e.swDocPART
+    myDocTypes(1) = swDocumentTypes_e.swDocASSEMBLY
 
-    myVS = Assembly.GetAssembly(Me.GetType)
+    myAssembly = Assembly.GetAssembly(Me.GetType)
 
     Dim cmdGroupErr As Integer = 0
     Dim ignorePrevious As Boolean = False
@@ -226,30 +226,30 @@ Imports DraleFen.mdlSolidWorks
     ' tab loop then recreates the tabs.
     Dim getDataResult As Boolean = iCmdMgr.GetGroupDataFromRegistry(mainCmdGroupID, regData)
 
-    Dim storedIDs As New List(Of Integer)
+    Dim addinIDs As New List(Of Integer)
 
     If myEnableSweep Then
-      storedIDs.Add(0)
+      addinIDs.Add(0)
     End If
 
     If myEnableTP Then
-      storedIDs.Add(1)
+      addinIDs.Add(1)
     End If
 
     If myEnablePipe Then
-      storedIDs.Add(2)
+      addinIDs.Add(2)
     End If
 
 
     If myEnablePropertiesAddin Then
-      storedIDs.Add(3)
-      storedIDs.Add(4)
-      storedIDs.Add(5)
+      addinIDs.Add(3)
+      addinIDs.Add(4)
+      addinIDs.Add(5)
 
     End If
 
     If myEnableCopyProps Then
-      storedIDs.Add(6)
+      addinIDs.Add(6)
     End If
 
 
@@ -257,7 +257,7 @@ Imports DraleFen.mdlSolidWorks
 
       ' Only user IDs 0 to 6 are listed for the comparison. A mismatch sets ignorePrevious, so
       ' saved toolbar customisation is discarded and the tabs are rebuilt.
-      If Not CompareIDs(CType(regData, Integer()), storedIDs.ToArray()) Then
+      If Not CompareIDs(CType(regData, Integer()), addinIDs.ToArray()) Then
         ignorePrevious = True
       End If
 
@@ -267,7 +267,7 @@ Imports DraleFen.mdlSolidWorks
     ' ignorePrevious True makes SolidWorks drop any user customisation stored for this group ID.
     iCmdGroup = iCmdMgr.CreateCommandGroup2(mainCmdGroupID, myTitle, myToolTip, "", -1, ignorePrevious, cmdGroupErr)
 
-    If iCmdGroup Is Nothing Or myVS Is Nothing Then
+    If iCmdGroup Is Nothing Or myAssembly Is Nothing Then
       Throw New NullReferenceException
     End If
 
@@ -292,10 +292,10 @@ Imports DraleFen.mdlSolidWorks
     Dim SweepFlag As Integer = menuToolbarOption
     Dim PipeFlag As Integer = menuToolbarOption
     Dim PropertyFlag As Integer = menuToolbarOption
-    ' A value of 1 adds the item to the menu only, without a toolbar button.
-    Dim PropertySubmenuFlag As Integer = 1
+    ' swMenuItem alone adds the item to the menu only, without a toolbar button.
+    Dim PropertySubmenuFlag As Integer = swCommandItemType_e.swMenuItem
     Dim CopyPropsFlag As Integer = menuToolbarOption
-    Dim ImportExportDXFFlag As Integer = 1
+    Dim ImportExportDXFFlag As Integer = swCommandItemType_e.swMenuItem
 
     If Not myEnableTP Then TPFlag = 0
     If Not myEnableSweep Then SweepFlag = 0
@@ -362,11 +362,11 @@ Imports DraleFen.mdlSolidWorks
 
     Dim offset As Integer = 0
 
-    For Each moduleIndex As Integer In myModuleID
+    For Each docType As Integer In myDocTypes
 
       Dim iCmdTab As ICommandTab
 
-      iCmdTab = iCmdMgr.GetCommandTab(moduleIndex, myTitle)
+      iCmdTab = iCmdMgr.GetCommandTab(docType, myTitle)
 
       ' And binds tighter than Or. The tab is removed when it exists and no registry data was
       ' found, or whenever the stored IDs differ.
@@ -385,7 +385,7 @@ Imports DraleFen.mdlSolidWorks
         Dim cmdIDs As New List(Of Integer)
         Dim cmdTypes As New List(Of Integer)
 
-        iCmdTab = iCmdMgr.AddCommandTab(moduleIndex, myTitle)
+        iCmdTab = iCmdMgr.AddCommandTab(docType, myTitle)
 
         iCmdBox = iCmdTab.AddCommandTabBox()
 
@@ -460,7 +460,7 @@ Imports DraleFen.mdlSolidWorks
 
     Next
 
-    myVS = Nothing
+    myAssembly = Nothing
 
   End Sub
 
@@ -557,10 +557,10 @@ Imports DraleFen.mdlSolidWorks
 
     Dim activeDoc As ModelDoc2
     Dim handler As clsDocumentEventHandler
-    Dim key_title As Integer = openDocs.Count
+    Dim docCount As Integer = openDocs.Count
 
-    If key_title > 0 Then
-      Dim openDocArr() As Object = New Object(key_title - 1) {}
+    If docCount > 0 Then
+      Dim openDocArr() As Object = New Object(docCount - 1) {}
       ' The keys are copied first because changing a Hashtable while enumerating its Keys throws.
       openDocs.Keys.CopyTo(openDocArr, 0)
 
@@ -724,12 +724,8 @@ Imports DraleFen.mdlSolidWorks
       ' an assembly with a top-level component at this path.
       Part = GetModelDoc(suggestedFileName)
       If Not Part Is Nothing Then
-        Dim suggestedvirtualpath As String
-
-        suggestedvirtualpath = ""
-
         Dim myForm As New frmProperties
-        myForm.Populate(suggestedvirtualpath, False, False, True)
+        myForm.Populate("", False, False, True)
         Dim myResult = myForm.ShowDialog()
 
         If myResult = DialogResult.OK Then
@@ -865,7 +861,7 @@ Imports DraleFen.mdlSolidWorks
 
     Dim rootComponent As Component2 = CType(activeConfiguration.GetRootComponent(), Component2)
 
-    Dim compArr As Object = CType(rootComponent.GetChildren(), Object)
+    Dim compArr As Object = rootComponent.GetChildren()
 
     If compArr Is Nothing Then Return Nothing
 
