@@ -151,7 +151,7 @@ nodialog:
         If Not myPropertyOptions.EnableProperties Then GoTo nodialog
 
 
-        swFolder = swApp.GetUserPreferenceStringValue(28)
+        swFolder = swApp.GetUserPreferenceStringValue(swUserPreferenceStringValue_e.swFileLocationsMaterialPropertyDatabases)
         ' Only the first folder of the semicolon-separated list is used to find the material
         ' database.
         pathArray = Split(swFolder, ";")
@@ -166,7 +166,7 @@ nodialog:
         myConfig = Part.GetActiveConfiguration
         ConfigName = myConfig.Name
         If Not myPropertyOptions.ManageConfigs Then ConfigName = ""
-        If Part.GetType = 3 Then
+        If Part.GetType = swDocumentTypes_e.swDocDRAWING Then
             cpmHandler = Part.Extension.CustomPropertyManager("")
         Else
             cpmHandler = Part.Extension.CustomPropertyManager(ConfigName)

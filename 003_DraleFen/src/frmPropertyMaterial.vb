@@ -27,12 +27,12 @@ Public Class frmPropertyMaterial
         Dim ComboDisplay As clsComboItem
         Dim LibraryCount As Integer
 
-        swMatPath = swApp.GetUserPreferenceStringValue(28)
+        swMatPath = swApp.GetUserPreferenceStringValue(SolidWorks.Interop.swconst.swUserPreferenceStringValue_e.swFileLocationsMaterialPropertyDatabases)
 
         Dim Paths() As String
 
         Paths = Split(swMatPath, ";")
-        If (Paths Is Nothing) Then
+        If Paths Is Nothing Then
             MsgBox("Cannot find the SolidWorks Material Library Folder.")
             Exit Sub
         End If
