@@ -1117,7 +1117,7 @@ Imports DraleFen.mdlSolidWorks
   End Function
 
   Sub Import3DDXFCallback()
-    mdlImportDXF2.ImportDXFFile()
+    mdlImportDXF.ImportDXFFile()
 
   End Sub
 

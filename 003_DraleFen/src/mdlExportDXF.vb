@@ -16,7 +16,7 @@ Public Module mdlExportDXF
     ''' Handle for the next entity, written in hex under group code 5. 186 is written as "BA". Every
     ''' writer advances it after each entity.
     ''' </summary>
-    Dim myLineCount As Integer
+    Dim myNextHandle As Integer
     Dim Part As ModelDoc2
 
     ''' <summary>
@@ -26,9 +26,9 @@ Public Module mdlExportDXF
 
         'Note: Most of this will be meaningless as it is mostly copied together from other samples
         'just trying different things.
-        'Mainly TessTriangles for creating polyphase objects.
+        'Mainly TessTriangles for creating polyface objects.
 
-        myLineCount = 186
+        myNextHandle = 186
 
         Part = swApp.ActiveDoc
 
@@ -221,7 +221,7 @@ Public Module mdlExportDXF
         sw.WriteLine("LINE")
 
         sw.WriteLine("  5")
-        sw.WriteLine(myLineCount.ToString("X"))
+        sw.WriteLine(myNextHandle.ToString("X"))
 
         sw.WriteLine("330")
         sw.WriteLine("1F")
@@ -256,7 +256,7 @@ Public Module mdlExportDXF
         sw.WriteLine("  0")
 
         ' Each line uses up two handle values.
-        myLineCount += 2
+        myNextHandle += 2
 
     End Sub
 
@@ -279,7 +279,7 @@ Public Module mdlExportDXF
         Dim myVertex As Vertex
         Dim myEdge As Edge
 
-        Dim myVertices
+        Dim myEdges
         Dim myPts As Object
 
         Dim myPoint As clsPoint3d
@@ -326,11 +326,11 @@ Public Module mdlExportDXF
         SR.Close()
 
         ' The corner order follows the order in which the edges are returned.
-        myVertices = myFace.GetEdges
+        myEdges = myFace.GetEdges
 
-        For i = 0 To UBound(myVertices)
+        For i = 0 To UBound(myEdges)
 
-            myEdge = myVertices(i)
+            myEdge = myEdges(i)
             myVertex = myEdge.GetStartVertex
 
             ' A closed edge, such as a full circle, has no start vertex and gives no corner.
@@ -377,7 +377,7 @@ Public Module mdlExportDXF
 
         sw.WriteLine("3DFACE")
         sw.WriteLine("  5")
-        sw.WriteLine(myLineCount.ToString("X"))
+        sw.WriteLine(myNextHandle.ToString("X"))
         sw.WriteLine(" 8")
         sw.WriteLine("FACE_3D")
         sw.WriteLine(" 62")
@@ -399,7 +399,7 @@ Public Module mdlExportDXF
         sw.WriteLine("  0")
 
         ' Each face uses up one handle value per point, four for a triangle.
-        myLineCount += myPts.Count
+        myNextHandle += myPts.Count
 
     End Sub
     ''' <summary>
@@ -422,7 +422,7 @@ Public Module mdlExportDXF
         Dim myVertex As Vertex
         Dim myEdge As Edge
 
-        Dim myVertices
+        Dim myEdges
         Dim myPts As Object
 
         Dim myPoint As clsPoint3d
@@ -485,14 +485,14 @@ Public Module mdlExportDXF
                 Continue For
             End If
 
-            myVertices = myFace.GetEdges
+            myEdges = myFace.GetEdges
 
             ' The list is reused for every face, so the previous face's points are removed here.
             myPoints.Clear()
 
-            For i = 0 To UBound(myVertices)
+            For i = 0 To UBound(myEdges)
 
-                myEdge = myVertices(i)
+                myEdge = myEdges(i)
                 myVertex = myEdge.GetStartVertex
 
                 ' A closed edge, such as a full circle, has no start vertex and gives no corner.

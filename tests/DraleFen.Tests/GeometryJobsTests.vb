@@ -97,7 +97,7 @@ Public Class GeometryJobsTests
     Assert.Equal({0.001, 0.003, -0.002}, {last.Points(0).X, last.Points(0).Y, last.Points(0).Z})
     Assert.Equal(0.01, last.Segments.Single().GetLength(), 9)
     Assert.Equal(5, doc.Features.OfType(Of Sketch).Count())
-    Dim lines = CType(GetType(clsSketch3d).Assembly.GetType("DraleFen.mdlImportDXF2").GetField("DXFLines3d", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), List(Of clsDXFLine))
+    Dim lines = CType(GetType(clsSketch3d).Assembly.GetType("DraleFen.mdlImportDXF").GetField("DXFLines3d", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), List(Of clsDXFLine))
     Assert.Equal(Drawing.Color.White.ToArgb(), lines.Single().Color.ToArgb())
   End Sub
 

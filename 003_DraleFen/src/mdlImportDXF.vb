@@ -3,7 +3,7 @@ Option Compare Text
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 
-Module mdlImportDXF2
+Module mdlImportDXF
     Dim Faces3D As New List(Of clsSketch3d)
     Dim DXFPoints3d As New List(Of clsPoint3d)
     Dim DXFLines3d As New List(Of clsDXFLine)
@@ -176,7 +176,7 @@ Module mdlImportDXF2
         Dim i As Integer
         Dim myVert As List(Of clsPoint3d)
         myVert = New List(Of clsPoint3d)
-        Dim myLineType As String
+        Dim myEntityType As String
         Dim numPts As Integer
         Dim myCode As String
         Dim myValue As String = ""
@@ -263,7 +263,7 @@ layerExit:
                     myLine = myReader.ReadLine
                 Loop
                 If myLine = "POINT" Then
-                    myLineType = myLine
+                    myEntityType = myLine
                     If myReader.EndOfStream Then Exit Do
                     myLine = myReader.ReadLine
                     Do Until Trim(myLine) = "10"
@@ -291,7 +291,7 @@ layerExit:
 
 
                 ElseIf UCase(myLine) = "LINE" Then
-                    myLineType = myLine
+                    myEntityType = myLine
                     If myReader.EndOfStream Then Exit Do
                     myLine = myReader.ReadLine
                     myCurLine = New clsDXFLine
@@ -357,7 +357,7 @@ layerExit:
 
 
                 ElseIf UCase(myLine) = "POLYLINE" Or UCase(myLine) = "LWPOLYLINE" Then
-                    myLineType = myLine
+                    myEntityType = myLine
                     If myReader.EndOfStream Then Exit Do
                     myLine = myReader.ReadLine
                     myCurLine = New clsDXFLine
@@ -385,15 +385,15 @@ layerExit:
                     ' An old-style POLYLINE carries VERTEX sub-entities ending in SEQEND. An
                     ' LWPOLYLINE gives its vertex count in group 90, followed by repeated 10 and
                     ' 20 pairs.
-                    Do While myLineType = "POLYLINE" And Trim(myLine) <> "VERTEX" Or myLineType = "LWPOLYLINE" And Trim(myLine) <> "90"
+                    Do While myEntityType = "POLYLINE" And Trim(myLine) <> "VERTEX" Or myEntityType = "LWPOLYLINE" And Trim(myLine) <> "90"
                         If myReader.EndOfStream Then Exit Do
                         myLine = myReader.ReadLine
                     Loop
-                    If myLineType = "POLYLINE" Then
+                    If myEntityType = "POLYLINE" Then
                         If myReader.EndOfStream Then Exit Do
                         myLine = myReader.ReadLine
                     End If
-                    If myLineType = "LWPOLYLINE" Then
+                    If myEntityType = "LWPOLYLINE" Then
                         If myReader.EndOfStream Then Exit Do
                         myLine = myReader.ReadLine
                         numPts = CInt(myLine)
@@ -436,7 +436,7 @@ layerExit:
 
                         myVert.Add(myPt)
                         ' An LWPOLYLINE stops once numPts vertices are collected.
-                        If myLineType = "LWPOLYLINE" And myVert.Count >= numPts Then Exit Do
+                        If myEntityType = "LWPOLYLINE" And myVert.Count >= numPts Then Exit Do
 
                         If myReader.EndOfStream Then Exit Do
                         Do Until Trim(myLine) = "VERTEX"
@@ -459,7 +459,7 @@ addFace:
 
 
                 ElseIf UCase(myLine) = "3DFACE" Then
-                    myLineType = myLine
+                    myEntityType = myLine
                     If myReader.EndOfStream Then Exit Do
                     myLine = myReader.ReadLine
                     Do Until Trim(myLine) = "10"
