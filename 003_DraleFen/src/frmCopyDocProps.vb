@@ -28,7 +28,7 @@ Public Class frmCopyDocProps
 
         Dim varEnumValues As Object
         Dim i As Integer, myValue As Integer
-        Dim Unit As Boolean, strVal As String
+        Dim boolVal As Boolean, strVal As String
         Dim swErrors As Integer, swWarnings As Integer
         Dim intVal As Integer
         Dim dValue As Double
@@ -79,8 +79,8 @@ Public Class frmCopyDocProps
                     For i = 0 To UBound(varEnumValues)
                         myValue = varEnumValues(i)
                         Try
-                            Unit = CBool(swSourceExt.GetUserPreferenceToggle(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified))
-                            swTargetExt.SetUserPreferenceToggle(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified, CBool(Unit))
+                            boolVal = swSourceExt.GetUserPreferenceToggle(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified)
+                            swTargetExt.SetUserPreferenceToggle(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified, boolVal)
                             pBar1.Value = Math.Min(100, 100 * i / UBound(varEnumValues))
                             Application.DoEvents()
                         Catch ex As Exception
@@ -101,8 +101,8 @@ Public Class frmCopyDocProps
                         ' the bar is not updated for it.
                         If myValue = 222 Then Continue For
                         Try
-                            intVal = CInt(swSourceExt.GetUserPreferenceInteger(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified))
-                            swTargetExt.SetUserPreferenceInteger(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified, CInt(intVal))
+                            intVal = swSourceExt.GetUserPreferenceInteger(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified)
+                            swTargetExt.SetUserPreferenceInteger(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified, intVal)
                             pBar1.Value = Math.Min(100, 100 * i / UBound(varEnumValues))
                             Application.DoEvents()
                         Catch ex As Exception
@@ -123,8 +123,8 @@ Public Class frmCopyDocProps
                         If myValue = 94 Then Continue For
                         If myValue = 188 Then Continue For
                         Try
-                            dValue = CDbl(swSourceExt.GetUserPreferenceDouble(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified))
-                            swTargetExt.SetUserPreferenceDouble(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified, CDbl(dValue))
+                            dValue = swSourceExt.GetUserPreferenceDouble(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified)
+                            swTargetExt.SetUserPreferenceDouble(myValue, swUserPreferenceOption_e.swDetailingNoOptionSpecified, dValue)
                             pBar1.Value = Math.Min(100, 100 * i / UBound(varEnumValues))
                             Application.DoEvents()
                         Catch ex As Exception
@@ -261,21 +261,21 @@ Public Class frmCopyDocProps
         tSource.Text = OpenFileDialog1.FileName
     End Sub
 
-    Private Sub btnTarget_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTargetFolder.Click
+    Private Sub btnTargetFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTargetFolder.Click
         Dim myResponse As DialogResult = FolderBrowserDialog1.ShowDialog()
         If myResponse <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         tTargetFolder.Text = FolderBrowserDialog1.SelectedPath
     End Sub
 
-    Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmCopyDocProps_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' All copying runs inside this closing handler. Any close without an OK result, including
         ' the Cancel button, returns here before any document is opened. Setting e.Cancel below
         ' keeps the form open so the user can correct the input.
         If Me.DialogResult <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         Dim Errors As Integer, Warnings As Integer
-        Dim swDocType As Integer ' 1=Part, 2=Assembly, 3=Drawing
+        Dim swDocType As Integer
         If tSource.Text = "" _
             Or (RadioButton1.Checked AndAlso tTargetFolder.Text = "") _
             Or (RadioButton2.Checked AndAlso tTargetFile.Text = "") _
@@ -288,14 +288,14 @@ Public Class frmCopyDocProps
         End If
 
         ' Option Compare Text makes this match case-insensitive, so ".SLDPRT" counts as a part.
-        ' Any other extension, including an unexpected one, is opened as a drawing (3).
+        ' Any other extension, including an unexpected one, is opened as a drawing.
         Select Case Path.GetExtension(tSource.Text)
             Case ".sldprt"
-                swDocType = 1
+                swDocType = swDocumentTypes_e.swDocPART
             Case ".sldasm"
-                swDocType = 2
+                swDocType = swDocumentTypes_e.swDocASSEMBLY
             Case Else
-                swDocType = 3
+                swDocType = swDocumentTypes_e.swDocDRAWING
         End Select
 
         ' Single-file mode checks only that the extension matches the source. The chosen file may
@@ -338,8 +338,8 @@ Public Class frmCopyDocProps
             Next targetDoc
             ' This insane loop is to handle the situation of converting an assembly. Convert all the
             ' assemblies, then process the parts to handle any annotations on faces.
-            If swDocType = 2 Then
-                swDocType = 1
+            If swDocType = swDocumentTypes_e.swDocASSEMBLY Then
+                swDocType = swDocumentTypes_e.swDocPART
                 Dim strExt As String = ".sldprt"
                 For Each targetDoc In Directory.GetFiles(tTargetFolder.Text, "*" & strExt)
                     lblDocs.Text = "Processing document " & current & " of " & maxcount
@@ -357,7 +357,7 @@ Public Class frmCopyDocProps
 
     End Sub
 
-    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmCopyDocProps_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
 
@@ -384,7 +384,7 @@ Public Class frmCopyDocProps
     End Sub
 
     ''' <summary>
-    ''' Button1's DialogResult is OK, so this close reaches frmMain_FormClosing with an OK result
+    ''' Button1's DialogResult is OK, so this close reaches frmCopyDocProps_FormClosing with an OK result
     ''' and starts the copy.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
