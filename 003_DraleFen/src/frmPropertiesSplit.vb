@@ -57,10 +57,10 @@ Public Class frmPropertiesSplit
         If myPropertyOptions.NumberExe <> "" Then
             btnNumber.Visible = True
         Else
-            If docType = 1 Then
+            If docType = swDocumentTypes_e.swDocPART Then
                 myNumberFile = myPropertyOptions.NumberTxt
                 prefix = myPropertyOptions.PartPrefix
-            ElseIf docType = 2 Then
+            ElseIf docType = swDocumentTypes_e.swDocASSEMBLY Then
                 myNumberFile = myPropertyOptions.NumberTxt
                 If myPropertyOptions.AssyNumberTxt <> "" AndAlso _
                     System.IO.File.Exists(myPropertyOptions.AssyNumberTxt) Then
@@ -100,7 +100,7 @@ Public Class frmPropertiesSplit
 
     End Sub
 
-    Private Sub frmProperties_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmPropertiesSplit_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim ext As String = ""
         Dim vbReply As DialogResult
 
@@ -116,9 +116,9 @@ Public Class frmPropertiesSplit
             Else
                 myFilename = tNumber.Text
 
-                If docType = 1 Then ext = ".SLDPRT"
-                If docType = 2 Then ext = ".SLDASM"
-                If docType = 3 Then ext = ".SLDDRW"
+                If docType = swDocumentTypes_e.swDocPART Then ext = ".SLDPRT"
+                If docType = swDocumentTypes_e.swDocASSEMBLY Then ext = ".SLDASM"
+                If docType = swDocumentTypes_e.swDocDRAWING Then ext = ".SLDDRW"
 
                 ' The folder is given its "\" when it lacks one: "C:\Work\" & "0043" & ".SLDPRT".
                 If Strings.Right(tLocation.Text, 1) <> "\" Then tLocation.Text = tLocation.Text & "\"
@@ -245,7 +245,7 @@ Public Class frmPropertiesSplit
         End If
     End Sub
 
-    Private Sub frmProperties_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub frmPropertiesSplit_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         tNumber.Focus()
         ' Clamping keeps a saved position from placing the window above or left of the screen
         ' edge.

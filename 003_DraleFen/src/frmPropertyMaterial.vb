@@ -27,7 +27,7 @@ Public Class frmPropertyMaterial
         Dim ComboDisplay As clsComboItem
         Dim LibraryCount As Integer
 
-        swMatPath = swApp.GetUserPreferenceStringValue(SolidWorks.Interop.swconst.swUserPreferenceStringValue_e.swFileLocationsMaterialPropertyDatabases)
+        swMatPath = swApp.GetUserPreferenceStringValue(swUserPreferenceStringValue_e.swFileLocationsMaterialPropertyDatabases)
 
         Dim Paths() As String
 

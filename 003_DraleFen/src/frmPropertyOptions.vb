@@ -26,7 +26,7 @@ Public Class frmPropertyOptions
         Me.tFile.Text = myFile.FileName
     End Sub
 
-    Private Sub frmOptions_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmPropertyOptions_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         ' Validation and saving run only when closing with OK. Cancel or the close box discards
         ' all edits.
         If Me.DialogResult <> Windows.Forms.DialogResult.OK Then Exit Sub
@@ -246,7 +246,7 @@ Public Class frmPropertyOptions
         Me.tEPDMProperties.Text = Join(inOptions.EPDMProperties.ToArray, vbCrLf)
     End Sub
 
-    Private Sub frmOptions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmPropertyOptions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.tFile.Text = mdlProperties.myPropertyDefinitionsFile
         Me.tOptionsFile.Text = mdlProperties.myPropertyOptionsFile
     End Sub

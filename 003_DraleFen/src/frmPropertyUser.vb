@@ -34,7 +34,7 @@ Public Class frmPropertyUser
         Next
     End Sub
 
-    Private Sub frmPropertyList_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmPropertyUser_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' On Cancel, ReturnList keeps its previous contents.
         If Me.DialogResult <> Windows.Forms.DialogResult.OK Then Exit Sub
 
