@@ -23,7 +23,7 @@ Imports System.Xml.Serialization
     ''' <summary>
     ''' Anything that shows this object as text shows its Name.
     ''' </summary>
-    Public Overrides Function toString() As String
+    Public Overrides Function ToString() As String
         Return myName
     End Function
 

@@ -338,8 +338,8 @@ Module mdlProperties
                             Return DialogResult.Cancel
                         End If
                         myLocation = iSaveFolder.SelectedPath
-                        ' The file name is appended directly to myLocation at 344, so the folder
-                        ' must end in a backslash.
+                        ' The file name is appended directly to myLocation, so the folder must end
+                        ' in a backslash.
                         If Right(myLocation, 1) <> "\" Then
                             myLocation = myLocation & "\"
                         End If
@@ -361,7 +361,7 @@ Module mdlProperties
         End If
 
         ' Number is written only after a folder is accepted. A cancel in the dialog still leaves
-        ' the other output properties already set at 288.
+        ' the other output properties already set above.
         SetVariable(myMgr, "Number", myNumber)
 
         myFilename = myNumber
